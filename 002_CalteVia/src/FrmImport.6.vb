@@ -1,0 +1,463 @@
+Imports System.IO
+Imports Microsoft.VisualBasic.FileIO.FileSystem
+Imports System.IO.FileStream
+Imports valvaNor.Globale
+Imports System.IO.Compression
+Imports System.Data.SqlClient
+
+Partial Public Class FrmImport
+    Inherits System.Windows.Forms.Form
+
+    'analizza file presenti nella cartella scelta Locale
+    Public Sub AnalizzapathLocale()
+
+        Dim fil() As String = {}
+        Dim fil2() As String = {}
+        sPathFileTemp = TxtPathLocale.Text
+
+        fil = IO.Directory.GetFiles(sPathFileTemp, "*.*")
+
+        'escludo dall'elenco i file xml DTV e MMAGVEND
+        Dim idx As Integer
+        Dim idx2 As Integer
+        idx2 = 0
+        For idx = 0 To fil.Count - 1
+            Dim sNomeFile As String = ""
+            Dim sPath As String = ""
+            'scompongo nome file e path
+            sPath = ""
+            Call SeparaPathFile(fil(idx), sPath, sNomeFile)
+            ' These XML files are kept out of the text sampling and the moves. The DTV ones are
+            ' listed for import at the end.
+            If (sNomeFile.StartsWith("DTV&", StringComparison.OrdinalIgnoreCase) And sNomeFile.EndsWith(".xml", StringComparison.OrdinalIgnoreCase)) _
+                    Or (sNomeFile.StartsWith("#DTV&", StringComparison.OrdinalIgnoreCase) And sNomeFile.EndsWith(".xml", StringComparison.OrdinalIgnoreCase)) _
+                    Or (sNomeFile.StartsWith("MMAGVEND&", StringComparison.OrdinalIgnoreCase) And sNomeFile.EndsWith(".xml", StringComparison.OrdinalIgnoreCase)) Then
+            Else
+                ReDim Preserve fil2(idx2)
+                fil2(idx2) = fil(idx)
+                idx2 = idx2 + 1
+            End If
+
+        Next
+
+        ' fil is reused as the list of text files to read, and idx restarts as its fill counter.
+        idx = 0
+        fil = {}
+
+        'scompattazione documenti .zip e loro cancellazione
+        For idx2 = 0 To fil2.Count - 1
+
+
+            Dim sNomeFile As String
+            sNomeFile = fil2(idx2)
+
+            If sNomeFile.EndsWith(".zip", StringComparison.OrdinalIgnoreCase) = True Then
+                Using z As ZipArchive = ZipFile.OpenRead(fil2(idx2))
+
+                    'unzip cartella zippata
+                    For Each entry As ZipArchiveEntry In z.Entries
+
+                        'elenco documenti che terminano con .txt
+                        If entry.FullName.EndsWith(".TXT", StringComparison.OrdinalIgnoreCase) = True _
+                            AndAlso PercorsoInCartella(Path.Combine(sPathFileTemp, entry.FullName), sPathFileTemp) Then
+
+                            ' ExtractToFile without overwrite throws if the target exists, so any
+                            ' earlier copy is deleted first.
+                            If Dir(Path.Combine(sPathFileTemp, entry.FullName)) <> "" Then Kill(Path.Combine(sPathFileTemp, entry.FullName))
+                            ZipFileExtensions.ExtractToFile(entry, Path.Combine(sPathFileTemp, entry.FullName))
+
+                            'verifica che il documento sia stato estratto dalla cartella zippata, poi cancello il documento .zip
+                            If Dir(Path.Combine(sPathFileTemp, entry.FullName)) <> "" Then
+
+                                ReDim Preserve fil(idx)
+                                fil(idx) = Path.Combine(sPathFileTemp, entry.FullName)
+                                idx = idx + 1
+                            End If
+                        End If
+
+                    Next
+
+                End Using
+                'copia zip e lascio file txt
+                Dim sPath As String = ""
+                Dim sNome As String = ""
+
+                Call SeparaPathFile(fil2(idx2), sPath, sNome)
+
+                If Not My.Computer.FileSystem.DirectoryExists(sPathFileTemp + "\ORIG") Then MkDir(sPathFileTemp + "\ORIG")
+                ' Copy, then delete only once the copy is found, so a failed copy leaves the zip
+                ' where it was.
+                Call FileCopy(Path.Combine(sPathFileTemp, sNome), Path.Combine(sPathFileTemp + "\ORIG", sNome))
+                If My.Computer.FileSystem.FileExists(Path.Combine(sPathFileTemp + "\ORIG", sNome)) Then
+                    Kill(Path.Combine(sPathFileTemp, sNome))
+                End If
+            Else
+                ' Word and Excel files are neither read nor moved. Anything else, PDFs included,
+                ' is sampled as text below.
+                If fil2(idx2).EndsWith(".doc", StringComparison.OrdinalIgnoreCase) = False And fil2(idx2).EndsWith(".docx", StringComparison.OrdinalIgnoreCase) = False _
+                    And fil2(idx2).EndsWith(".xls", StringComparison.OrdinalIgnoreCase) = False And fil2(idx2).EndsWith(".xlsx", StringComparison.OrdinalIgnoreCase) = False Then
+
+                    ReDim Preserve fil(idx)
+                    fil(idx) = fil2(idx2)
+                    idx = idx + 1
+
+                End If
+            End If
+
+        Next
+
+
+
+        'scorre l'elenco file e verifica se deve importare bolle o fatture e se il file è di Bolle fa il pre-calcolo
+        For idx = 0 To fil.Count - 1
+            Dim nHDBOL As Integer = 0
+            Dim nTC As Integer = 0
+            Dim nArg As Integer = 0
+            Dim nDDT As Integer = 0
+            Dim nDEMO As Integer = 0
+            Dim nSACCHI As Integer = 0
+            Dim nSACCHI2025 As Integer = 0
+            Dim nBH As Integer = 0
+            Dim nTRE As Integer = 0
+
+            Dim fnr As Integer = 0
+            fnr = FreeFile()
+            Call FileOpen(fnr, fil(idx), OpenMode.Input, OpenAccess.Default, OpenShare.Default, -1)
+            Dim s1 As String
+            Dim s2 As String
+            Dim s3 As String
+            Dim s21 As String
+            Dim s22 As String
+
+
+            ' Each read has its own Try because LineInput throws at end of file; a file shorter
+            ' than three lines leaves the missing lines as "".
+            Try
+                s1 = LineInput(fnr)
+            Catch ex As Exception
+                s1 = ""
+            End Try
+            Try
+                s2 = LineInput(fnr)
+            Catch ex As Exception
+                s2 = ""
+            End Try
+            Try
+                s3 = LineInput(fnr)
+            Catch ex As Exception
+                s3 = ""
+            End Try
+            s21 = ""
+            s22 = ""
+            If Trim(s3) <> "" Then
+                If Mid(s3, 1, 8) = "Data   :" Then
+                    Try
+                        Dim s42 As String = LineInput(fnr)
+                    Catch ex As Exception
+
+                    End Try
+                    Try
+                        s21 = LineInput(fnr)
+                    Catch ex As Exception
+                        s21 = ""
+                    End Try
+                    Try
+                        s22 = LineInput(fnr)
+                    Catch ex As Exception
+                        s22 = ""
+                    End Try
+                End If
+            End If
+            FileClose(fnr)
+
+            Dim qR() As String = {}
+            Dim rR() As String = {}
+            Dim A() As String = {}
+
+            qR = s1.Split(";")
+            rR = s2.Split(";")
+            A = s3.Split(";")
+
+
+            Dim sNome As String = ""
+            Dim sPath As String = ""
+
+
+            Call SeparaPathFile(fil(idx), sPath, sNome)
+            'se il file è di BOLLE faccio pre-calcolo
+            If (sNome.StartsWith("idg_bol", StringComparison.OrdinalIgnoreCase) = True Or sNome.StartsWith("bol", StringComparison.OrdinalIgnoreCase) = True) _
+               And Mid(s1, 1, 5).ToUpper = "HDBOL" Then
+                nHDBOL = nHDBOL + 1
+            End If
+            If Mid(s1, 1, 1).ToUpper = "T" And Mid(s2, 1, 1).ToUpper = "C" And _
+                IsNumeric(Mid(s1, 2, 7)) And IsNumeric(Mid(s2, 2, 7)) And IsNumeric(Mid(s1, 9, 2)) _
+                And Mid(s1, 11, 1) = "/" And IsNumeric(Mid(s1, 12, 2)) And Mid(s1, 14, 1) = "/" _
+                And IsNumeric(Mid(s1, 15, 2)) And IsNumeric(Mid(s1, 17, 11)) Then
+                nTC = nTC + 1
+            End If
+            If qR.Count > 4 Then
+                If qR(0).Trim = "Des.Tipo Docum." And qR(1).Trim = "Num.Documento" And qR(2).Trim = "Data Docum." _
+                    And qR(3).Trim = "Numero Rifer." And qR(4).Trim = "Data Rifer." And Mid(rR(0).Trim, 1, 5) = "Docum" Then
+                    nArg = nArg + 1
+                End If
+            End If
+            'controllo tracciato DDT
+            If sNome.StartsWith("DDT_", StringComparison.OrdinalIgnoreCase) Then
+                If Len(sNome) > 12 Then
+                    ' Compares the 12 characters after "DDT_" in the file name with columns 41–52
+                    ' of the first line.
+                    If Mid(sNome, 5, 12) = Mid(s1, 41, 12) And Mid(s1, 1, 1) = "C" Then
+                        nDDT = nDDT + 1
+                    End If
+                End If
+            End If
+            ' The date is stored yyyymmdd at columns 17–24 and rebuilt as dd/mm/yyyy for IsDate,
+            ' e.g. "20240315" becomes "15/03/2024". IsDate follows the current culture, so the
+            ' day-first reading depends on it.
+            If Mid(s1, 4, 2).ToUpper = "D " And Mid(s1, 6, 2).ToUpper = "20" _
+                 AndAlso (IsDate(Mid(s1, 23, 2) + "/" + Mid(s1, 21, 2) + "/" + Mid(s1, 17, 4)) _
+                 And IsNumeric(Mid(s1, 25, 4))) Then
+                nDEMO = nDEMO + 1
+            End If
+            'controllo tracciato Sacchi
+            If InStr(s1, "Numero DDT;Numero consegna;Codice Destinazione Merce;Descrizione Destinazione Merce") > 0 _
+                And InStr(s1, "Filiale;Tipo di consegna;Data Documento;numero riga;Numero Protocollo") > 0 Then
+                nSACCHI = nSACCHI + 1
+            End If
+            If Mid(s1, 1, 2).ToUpper = "BH" And Mid(s2, 1, 2).ToUpper = "BD" Or _
+                Mid(s2, 1, 2).ToUpper = "BH" And Mid(s3, 1, 2).ToUpper = "BD" Then
+
+                nSACCHI2025 = nSACCHI2025 + 1
+
+            End If
+            If Mid(s1, 1, 2) = "01" And Mid(s2, 1, 2).ToUpper = "02" And Mid(s1, 30, 4).ToUpper = "IDRO" Or _
+                Mid(s2, 1, 2) = "01" And Mid(s3, 1, 2).ToUpper = "02" And Mid(s2, 30, 4).ToUpper = "IDRO" Then
+
+                nBH = nBH + 1
+
+            End If
+            If Mid(s3, 1, 8) = "Data   :" Then
+                If Mid(s21, 1, 8) = "Vettore/" And Mid(s22, 1, 8) = "--------" Then
+                    nTRE = nTRE + 1
+                End If
+            End If
+            If Not My.Computer.FileSystem.DirectoryExists(sPathFileTemp + "\ORIG") Then MkDir(sPathFileTemp + "\ORIG")
+
+            Dim vanome As String = ""
+            Dim vpath As String = ""
+
+
+            ' The file name comes back in the third argument, as in the other calls, so vpath
+            ' holds the bare name and vanome the folder; every copy and delete below combines
+            ' vpath with sPathFileTemp.
+            Call SeparaPathFile(fil(idx), vanome, vpath)
+            ' The order of these checks is the precedence: a file that matches several layouts
+            ' goes only to the first reader in the chain. A file matching none stays in the
+            ' folder. Only the ARGO branch moves the original depending on the reader's result;
+            ' every other branch moves it whatever the reader did.
+            If nTC > 0 Then
+                LeggiFileBS(fil(idx))
+                If Not My.Computer.FileSystem.DirectoryExists(sPathFileTemp + "\ORIG\BIESSE") Then MkDir(sPathFileTemp + "\ORIG\BIESSE")
+                Call FileCopy(Path.Combine(sPathFileTemp, vpath), Path.Combine(sPathFileTemp + "\ORIG\BIESSE", vpath))
+                If My.Computer.FileSystem.FileExists(Path.Combine(sPathFileTemp + "\ORIG\BIESSE", vpath)) Then
+                    Kill(Path.Combine(sPathFileTemp, vpath))
+                End If
+                ' Moves a zip with the same name as the text file if one is still there, e.g.
+                ' "t123.txt" becomes "T123.ZIP"; the upper-casing does not matter on Windows
+                ' paths.
+                If My.Computer.FileSystem.FileExists(Path.Combine(sPathFileTemp, Replace(vpath.ToUpper, ".TXT", ".ZIP", 1, -1, CompareMethod.Binary))) Then
+                    Call FileCopy(Path.Combine(sPathFileTemp, Replace(vpath.ToUpper, ".TXT", ".ZIP", 1, -1, CompareMethod.Binary)), _
+                                  Path.Combine(sPathFileTemp + "\ORIG\BIESSE", Replace(vpath.ToUpper, ".TXT", ".ZIP", 1, -1, CompareMethod.Binary)))
+                    If My.Computer.FileSystem.FileExists(Path.Combine(sPathFileTemp + "\ORIG\BIESSE", Replace(vpath.ToUpper, ".TXT", ".ZIP", 1, -1, CompareMethod.Binary))) Then
+                        Kill(Path.Combine(sPathFileTemp, Replace(vpath.ToUpper, ".TXT", ".ZIP", 1, -1, CompareMethod.Binary)))
+                    End If
+                End If
+            Else
+                If nHDBOL > 0 Then
+                    LeggiFileIDG(Path.Combine(sPathFileTemp, vpath))
+                    If Not My.Computer.FileSystem.DirectoryExists(sPathFileTemp + "\ORIG\IDG") Then MkDir(sPathFileTemp + "\ORIG\IDG")
+                    Call FileCopy(Path.Combine(sPathFileTemp, vpath), Path.Combine(sPathFileTemp + "\ORIG\IDG", vpath))
+                    If My.Computer.FileSystem.FileExists(Path.Combine(sPathFileTemp + "\ORIG\IDG", vpath)) Then
+                        Kill(Path.Combine(sPathFileTemp, vpath))
+                    End If
+                Else
+                    If nArg > 0 Then
+                        ' fil(idx) is already a full path, so Path.Combine returns it unchanged.
+                        LeggiFileEleGru01(Path.Combine(sPathFileTemp, fil(idx)))
+                        If Not My.Computer.FileSystem.DirectoryExists(sPathFileTemp + "\ORIG\ELETROGR01") Then MkDir(sPathFileTemp + "\ORIG\ELETROGR01")
+                        Call FileCopy(Path.Combine(sPathFileTemp, vpath), Path.Combine(sPathFileTemp + "\ORIG\ELETROGR01", vpath))
+                        If My.Computer.FileSystem.FileExists(Path.Combine(sPathFileTemp + "\ORIG\ELETROGR01", vpath)) Then
+                            Kill(Path.Combine(sPathFileTemp, vpath))
+                        End If
+                    Else
+                        If nDDT > 0 Then
+                            LeggiFileDEMO(Path.Combine(sPathFileTemp, fil(idx)))
+                            If Not My.Computer.FileSystem.DirectoryExists(sPathFileTemp + "\ORIG\DEMO") Then MkDir(sPathFileTemp + "\ORIG\DEMO")
+                            Call FileCopy(Path.Combine(sPathFileTemp, vpath), Path.Combine(sPathFileTemp + "\ORIG\DEMO", vpath))
+                            If My.Computer.FileSystem.FileExists(Path.Combine(sPathFileTemp + "\ORIG\DEMO", vpath)) Then
+                                Kill(Path.Combine(sPathFileTemp, vpath))
+                            End If
+                        Else
+                            If nDEMO > 0 Then
+                                LeggiFileSACCHI(Path.Combine(sPathFileTemp, fil(idx)))
+                                If Not My.Computer.FileSystem.DirectoryExists(sPathFileTemp + "\ORIG\SACCHI") Then MkDir(sPathFileTemp + "\ORIG\SACCHI")
+                                Call FileCopy(Path.Combine(sPathFileTemp, vpath), Path.Combine(sPathFileTemp + "\ORIG\SACCHI", vpath))
+                                If My.Computer.FileSystem.FileExists(Path.Combine(sPathFileTemp + "\ORIG\SACCHI", vpath)) Then
+                                    Kill(Path.Combine(sPathFileTemp, vpath))
+                                End If
+                            Else
+                                If nSACCHI > 0 Then
+                                    LeggiFileSACCHI2025(Path.Combine(sPathFileTemp, fil(idx)))
+                                    If Not My.Computer.FileSystem.DirectoryExists(sPathFileTemp + "\ORIG\SACCHI") Then MkDir(sPathFileTemp + "\ORIG\SACCHI")
+                                    Call FileCopy(Path.Combine(sPathFileTemp, vpath), Path.Combine(sPathFileTemp + "\ORIG\SACCHI", vpath))
+                                    If My.Computer.FileSystem.FileExists(Path.Combine(sPathFileTemp + "\ORIG\SACCHI", vpath)) Then
+                                        Kill(Path.Combine(sPathFileTemp, vpath))
+                                    End If
+                                Else
+                                    If nSACCHI2025 > 0 Then
+                                        LeggiFileEmmePI(Path.Combine(sPathFileTemp, fil(idx)))
+                                        If Not My.Computer.FileSystem.DirectoryExists(sPathFileTemp + "\ORIG\EMMEPI") Then MkDir(sPathFileTemp + "\ORIG\EMMEPI")
+                                        Call FileCopy(Path.Combine(sPathFileTemp, vpath), Path.Combine(sPathFileTemp + "\ORIG\EMMEPI", vpath))
+                                        If My.Computer.FileSystem.FileExists(Path.Combine(sPathFileTemp + "\ORIG\EMMEPI", vpath)) Then
+                                            Kill(Path.Combine(sPathFileTemp, vpath))
+                                        End If
+                                    Else
+                                        If nBH > 0 Then
+                                            LeggiFileIDROCENTRO(Path.Combine(sPathFileTemp, fil(idx)))
+                                            If Not My.Computer.FileSystem.DirectoryExists(sPathFileTemp + "\ORIG\IDROCENTRO") Then MkDir(sPathFileTemp + "\ORIG\IDROCENTRO")
+                                            Call FileCopy(Path.Combine(sPathFileTemp, vpath), Path.Combine(sPathFileTemp + "\ORIG\IDROCENTRO", vpath))
+                                            If My.Computer.FileSystem.FileExists(Path.Combine(sPathFileTemp + "\ORIG\IDROCENTRO", vpath)) Then
+                                                Kill(Path.Combine(sPathFileTemp, vpath))
+                                            End If
+                                        Else
+                                            If nTRE > 0 Then
+
+                                                ' Here the original is moved only when the reader
+                                                ' returns True, so a file it rejects stays for the
+                                                ' next scan.
+                                                If LeggiFileARGO(Path.Combine(sPathFileTemp, fil(idx))) = True Then
+                                                    If Not My.Computer.FileSystem.DirectoryExists(sPathFileTemp + "\ORIG\ARGO") Then MkDir(sPathFileTemp + "\ORIG\ARGO")
+                                                    Call FileCopy(Path.Combine(sPathFileTemp, vpath), Path.Combine(sPathFileTemp + "\ORIG\ARGO", vpath))
+                                                    If My.Computer.FileSystem.FileExists(Path.Combine(sPathFileTemp + "\ORIG\ARGO", vpath)) Then
+                                                        Kill(Path.Combine(sPathFileTemp, vpath))
+                                                    End If
+                                                End If
+
+                                            End If
+                                        End If
+                                    End If
+                                End If
+                            End If
+                        End If
+                    End If
+
+                End If
+            End If
+        Next
+
+        'recupero file xml e pdf
+        Dim vFils As New List(Of String)
+        vFils.Clear()
+        Erase fil
+        ' Only DTV and #DTV XML files and PDFs are offered for import after the scan.
+        fil = IO.Directory.GetFiles(sPathFileTemp, "#DTV*.xml")
+        For idx = 0 To fil.Count - 1
+            vFils.Add(fil(idx))
+        Next
+        Erase fil
+        fil = IO.Directory.GetFiles(sPathFileTemp, "DTV*.xml")
+        For idx = 0 To fil.Count - 1
+            vFils.Add(fil(idx))
+        Next
+
+        Erase fil
+        fil = IO.Directory.GetFiles(sPathFileTemp, "*.pdf")
+        For idx = 0 To fil.Count - 1
+            vFils.Add(fil(idx))
+        Next
+
+        CaricaElencoFile(vFils, "LOCAL")
+        lblAzione.Text = "Selezionare il documento da importare e quindi premere il pulsante Importa qui a destra "
+
+    End Sub
+
+    Private Function PercorsoInCartella(ByVal sPercorso As String, ByVal sCartella As String) As Boolean
+        ' The trailing separator keeps "C:\in" from matching "C:\inbox\...". An empty folder is
+        ' resolved as the current directory.
+        Dim sBase As String = Path.GetFullPath(If(sCartella = "", ".", sCartella)).TrimEnd(Path.DirectorySeparatorChar, Path.AltDirectorySeparatorChar) & Path.DirectorySeparatorChar
+        Return Path.GetFullPath(sPercorso).StartsWith(sBase, StringComparison.OrdinalIgnoreCase)
+    End Function
+
+    Private Sub cmbCliFor_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cmbCliFor.SelectedIndexChanged
+
+        Dim tipoCliFor As String
+        Dim cod_trac As Long
+        Dim PathDef As String
+        Dim codCliFor As String
+
+        If Trim(cmbCliFor.Text) = "" Then Exit Sub
+
+
+        tipoCliFor = Mid(vCliForCod(cmbCliFor.SelectedIndex), 1, 1)
+        ' Each entry is a one-character type followed by a numeric code, e.g. "F123" gives "F" and
+        ' 123. The list index must match the combo's items, and CLng throws if the rest is not
+        ' numeric.
+        cod_trac = CLng(Mid(vCliForCod(cmbCliFor.SelectedIndex), 2))
+
+        ssql = "Select COD_TRA , PATH_DEFAULT FROM TAB_TRA_CLIFOR " _
+                   & "WHERE CLI_FOR = " & cod_trac.ToString()
+        Call CreaRsAdo(ssql, 2, False)
+
+        ' Only the first row is used when several match.
+        If dtAdo.Rows.Count > 0 Then
+            codCliFor = DBT2T(dtAdo, 0, "COD_TRA")
+            PathDef = DBT2T(dtAdo, 0, "PATH_DEFAULT")
+        Else
+            PathDef = ""
+        End If
+        dtAdo.Dispose()
+
+        ' With no default path, the current folder is left as it is and no scan starts.
+        If PathDef <> "" Then
+            TxtPathLocale.Text = PathDef
+            'faccio apertura cartella di default
+            Me.cmdApriFolder_Click(sender, e)
+        End If
+
+    End Sub
+
+    Private Sub FrmImport_Activated(sender As Object, e As EventArgs) Handles Me.Activated
+
+        Dim fil() As String = {}
+        Dim vFils As New List(Of String)
+
+        'se non torno da browser
+        If bSalta = False Then
+
+            ' Dir returns "" when the folder does not exist, and then the list is left untouched.
+            If Dir(Me.sPathFileTemp, FileAttribute.Directory) = "" Then
+
+            Else
+
+                vFils.Clear()
+                Erase fil
+                ' Unlike the scan, this refresh lists every XML file in the folder, not only the
+                ' DTV ones.
+                fil = IO.Directory.GetFiles(Me.sPathFileTemp, "*.xml")
+                For idx As Integer = 0 To fil.Count - 1
+                    vFils.Add(fil(idx))
+                Next
+                Erase fil
+                fil = IO.Directory.GetFiles(Me.sPathFileTemp, "*.pdf")
+                For idx As Integer = 0 To fil.Count - 1
+                    vFils.Add(fil(idx))
+                Next
+                CaricaElencoFile(vFils, "LOCAL")
+
+            End If
+
+        End If
+
+    End Sub
+
+End Class
