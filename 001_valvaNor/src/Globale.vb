@@ -94,25 +94,7 @@ Public Module Globale
     Public sGblCommarea As String 'buffer passato da una form all'altra da inserire nel campo tag
     Public sGblPassDati As String
     '   ******************************************************************************************************************************
-    '   creo una constante per funzione Get e Write di un file ini
-    ' la dichiarazione è scomoda ma voluta
-    Declare Function GetPrivateProfileString Lib "kernel32" Alias "GetPrivateProfileStringA" (ByVal AppName As String,
-                                                                                                   ByVal KeyName As String,
-                                                                                                   ByVal keydefault As String,
-                                                                                                   ByVal ReturnString As String,
-                                                                                                   ByVal NumBytes As Integer,
-                                                                                                   ByVal Filename As String) As Integer
-    Declare Function WritePrivateProfileString Lib "kernel32" Alias "WritePrivateProfileStringA" (ByVal lpApplicationName As String,
-                                                                                                   ByVal lpKeyName As String,
-                                                                                                   ByVal lpString As String,
-                                                                                                   ByVal lpFileName As String) As Long
-
-    Declare Function GetProfileString Lib "kernel32" Alias "GetProfileStringA" (ByVal lpAppName As String,
-                                                                                      ByVal lpKeyName As String,
-                                                                                      ByVal lpDefault As String,
-                                                                                      ByVal lpReturnedString As String,
-                                                                                      ByVal nSize As Long) As Long
-
+    '   le funzioni Get e Write di un file ini (GetPrivateProfileString & co.) sono nel modulo ProfiloIni
     '   ******************************************************************************************************************************
     '   variabili di impostazione azienda
     Public sGblChrLike As String
