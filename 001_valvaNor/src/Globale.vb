@@ -1098,7 +1098,11 @@ Public Module Globale
     '       ******************************************************************************************************************************
     '       apre un Data set e un Data Table indipendente dalla connessione utilizzata
     '       Il Data set rsAdo ed il Data Table dtAdo
-    Public Sub CreaRsAdo(ByVal PSql As String, ByVal pTipoDB As Byte, Optional ByVal pContinua As Boolean = False)
+    Public Sub CreaRsAdo(ByVal PSql As String, ByVal pTipoDB As Byte)
+        CreaRsAdo(PSql, pTipoDB, False)
+    End Sub
+    '       pValori: valori dei parametri posizionali (?) dell'SQL, nell'ordine
+    Public Sub CreaRsAdo(ByVal PSql As String, ByVal pTipoDB As Byte, ByVal pContinua As Boolean, ByVal ParamArray pValori() As Object)
         Dim mssg As String
         Dim DbDesc = "DBSEL"
         Try
@@ -1106,6 +1110,9 @@ Public Module Globale
             Dim adapter As New OleDb.OleDbDataAdapter()
 
             comand.CommandText = PSql
+            For Each oValore As Object In pValori
+                comand.Parameters.AddWithValue("?", oValore)
+            Next
 
             '   l'istruzione sotto vale 1 -> AdoServizi   2 -> AdoContabil e cosi via.....
             If pTipoDB = 1 Then
