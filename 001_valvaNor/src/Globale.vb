@@ -214,7 +214,7 @@ Public Module Globale
                     sGblArguments(i + 1) = ""
                 Next
 
-                ReDim Preserve sGblArguments(sGblArguments.Count - 1)
+                ReDim Preserve sGblArguments(sGblArguments.Count - 2)
             Else
             End If
         End If

@@ -1,6 +1,57 @@
 Module CalteViaGlobal
     Public vgblFileInCorso() As String
     Public vgblHashForm() As Integer
+    Public Function xmlT2T(ByVal spTesto As String) As String
+        ' XmlDocument has already decoded entities in InnerText, so this removes one more layer:
+        ' file text "&amp;amp;" reads as "&amp;" and becomes "&".
+        xmlT2T = Replace(spTesto, "&amp;", "&")
+    End Function
+
+    ' parametri FTP della sezione CONNESSIONE dell'ini (frmImpDDT e FrmImport)
+    Public Sub LeggiParametriFtpIni(ByRef sServerFTP As String, ByRef sUteFTP As String, ByRef sPwdFTP As String,
+                                    ByRef sPwdCryptFTP As String, ByRef sPathUsePassive As String, ByRef sPathB2B As String)
+        sServerFTP = GetMyIni("CONNESSIONE", "FTPSERVER")
+        If sServerFTP = "" Then
+            WriMyIni("CONNESSIONE", "FTPSERVER", "")
+        End If
+        sUteFTP = GetMyIni("CONNESSIONE", "FTPUTENTE")
+        If sUteFTP = "" Then
+            WriMyIni("CONNESSIONE", "FTPUTENTE", "")
+        End If
+        Dim oEnc As New spEncrypt
+        sPwdCryptFTP = GetMyIni("CONNESSIONE", "FTPPWDCRYPT")
+        ' A plain-text password found in the ini is encrypted, saved, and its plain key is
+        ' blanked, so afterwards only the encrypted form is stored.
+        If sPwdCryptFTP = "" Then
+            sPwdFTP = GetMyIni("CONNESSIONE", "FTPPWD")
+            If sPwdFTP = "" Then
+                WriMyIni("CONNESSIONE", "FTPPWDCRYPT", " ")
+                WriMyIni("CONNESSIONE", "FTPPWD", " ")
+            Else
+                sPwdCryptFTP = oEnc.encryptString(sPwdFTP)
+                WriMyIni("CONNESSIONE", "FTPPWDCRYPT", sPwdCryptFTP)
+                WriMyIni("CONNESSIONE", "FTPPWD", "")
+            End If
+        Else
+            sPwdFTP = oEnc.decryptString(sPwdCryptFTP)
+        End If
+
+        sPathUsePassive = GetMyIni("CONNESSIONE", "FTPUSEPASSIVE")
+        If sPathUsePassive = "" Then
+            WriMyIni("CONNESSIONE", "FTPUSEPASSIVE", "SI")
+        End If
+        sPathUsePassive = UCase(sPathUsePassive)
+        If sPathUsePassive = "S" Then
+            sPathUsePassive = "SI"
+        End If
+
+        sPathB2B = GetMyIni("CONNESSIONE", "FTPPATHB2B")
+        If sPathB2B = "" Then
+            sPathB2B = "ftp.example/B2B/"
+            WriMyIni("CONNESSIONE", "FTPPATHB2B", sPathB2B)
+        End If
+    End Sub
+
     'funzioni di calcolo del codice interno per l'anagrafica
     Public Function CalCodBarSt(Pass_codbar As String, ByRef PassCOM13 As String) As String
         Dim Str1 As String

@@ -155,8 +155,13 @@ Partial Public Class FrmImport
         CaricaElencoFile(objCol, "LOCAL")
         lblAzione.Text = "Selezionare il documento da importare e quindi premere il pulsante Importa qui a destra "
 
-        txtPathFtp.Text = "b2bportal.example/B2B/" & sPartIvaSoc & "/"
+        txtPathFtp.Text = sPathB2B & sPartIvaSoc & "/"
 
+    End Sub
+
+    ' parametri FTP dell'ini, come in frmImpDDT
+    Public Sub leggiParametriFtp()
+        LeggiParametriFtpIni(sServerFTP, sUteFTP, sPwdFTP, sPwdCryptFTP, sPathUsePassive, sPathB2B)
     End Sub
 
     ''' <summary>

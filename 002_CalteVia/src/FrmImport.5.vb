@@ -19,6 +19,120 @@ Partial Public Class FrmImport
         Return sCartella + "\" + sNomeFile
     End Function
 
+    ''' <summary>
+    ''' Testo sicuro come contenuto di un elemento XML: "&" diventa "&amp;" una sola volta (un riferimento
+    ''' già scritto, come "&amp;", resta com'è) e i caratteri che XML non ammette si tolgono. "<", ">" e
+    ''' le virgolette restano: li sostituiscono i chiamanti.
+    ''' </summary>
+    Public Function VerificaXml(ByVal spTesto As String) As String
+        Dim sb As New System.Text.StringBuilder
+        For i As Integer = 0 To Len(spTesto) - 1
+            Dim c As Char = spTesto(i)
+            If c = "&"c AndAlso Not System.Text.RegularExpressions.Regex.IsMatch(spTesto.Substring(i), "^&(amp|lt|gt|quot|apos|#\d+|#x[0-9A-Fa-f]+);") Then
+                sb.Append("&amp;")
+            ElseIf System.Xml.XmlConvert.IsXmlChar(c) Then
+                sb.Append(c)
+            ElseIf i + 1 < spTesto.Length AndAlso System.Xml.XmlConvert.IsXmlSurrogatePair(spTesto(i + 1), c) Then
+                sb.Append(c).Append(spTesto(i + 1))
+                i += 1
+            End If
+        Next
+        Return sb.ToString()
+    End Function
+
+    ''' <summary>
+    ''' Legge il DDT stampato come resoconto (tracciato ARGO, descritto nel README): riga 2 "...: numero",
+    ''' riga 3 "Data   : gg/mm/aaaa", riga 5 le intestazioni delle colonne (inizia con "Vettore/"),
+    ''' riga 6 i trattini che fissano inizio e larghezza di ogni colonna, poi una riga per articolo fino
+    ''' a una riga vuota o di trattini. Scrive lo stesso XML DTV degli altri lettori; True se l'ha scritto.
+    ''' </summary>
+    Public Function LeggiFileARGO(ByVal spNomeFile As String) As Boolean
+        Dim fn As Integer
+        Dim vRighe As New List(Of String)
+        Dim zParIva As String
+        Dim zFornitore As Long
+        '
+        fn = FreeFile()
+        FileOpen(fn, spNomeFile, OpenMode.Input)
+        Do While Not EOF(fn)
+            vRighe.Add(LineInput(fn))
+        Loop
+        FileClose(fn)
+        If vRighe.Count < 7 Then Return False
+        Dim sNumDoc As String = Trim(Mid(vRighe(1), InStr(vRighe(1), ":") + 1))
+        Dim sDataDoc As String = Trim(Mid(vRighe(2), InStr(vRighe(2), ":") + 1))
+        If sNumDoc = "" Or Not IsDate(sDataDoc) Then Return False
+        sDataDoc = Format(CDate(sDataDoc), "dd/MM/yyyy")
+        '
+        ' colonne: ogni gruppo di trattini della riga 6, con il campo dell'intestazione che gli sta sopra
+        Dim vColonne As New List(Of System.Text.RegularExpressions.Match)
+        Dim vCampi As New List(Of String)
+        For Each m As System.Text.RegularExpressions.Match In System.Text.RegularExpressions.Regex.Matches(vRighe(5), "-+")
+            vColonne.Add(m)
+            vCampi.Add(CampoARGO(UCase(Trim(Mid(vRighe(4), m.Index + 1, m.Length)))))
+        Next
+        Dim nFine As Integer = 6
+        Do While nFine < vRighe.Count AndAlso Trim(vRighe(nFine)) <> "" AndAlso Not Trim(vRighe(nFine)).StartsWith("---")
+            nFine += 1
+        Loop
+        If nFine = 6 Then Return False
+        '
+        ssql = " SELECT PART_IVA, A.FORNITORE FROM ANAG_FOR AS A INNER JOIN TAB_TRA_CLIFOR AS B ON A.FORNITORE = B.CLI_FOR "
+        ssql = ssql + " WHERE B.COD_TRA = ?"
+        CreaRsAdo(ssql, 2, False, "ARGODDT")
+        If dtAdo.Rows.Count > 0 Then
+            zParIva = DBT2T(dtAdo, 0, "PART_IVA")
+            zFornitore = dbN2N(dtAdo, 0, "FORNITORE")
+        Else
+            zParIva = "00000000000"
+            zFornitore = 0
+        End If
+        dtAdo.Dispose()
+        '
+        fn = FreeFile()
+        FileOpen(fn, PercorsoFileTemp(sPathFileTemp, "DTV&" + Mid(sDataDoc, 7, 4) + "&" + sNumDoc + "&" + sDataDoc.Replace("/", "-") + "&" + zParIva + "&" + Trim(Str(zFornitore)) + ".xml"), OpenMode.Output)
+        Print(fn, "<?xml version=""1.0"" encoding=""ISO-8859-1"" standalone=""no"" ?>")
+        Print(fn, "<dataroot>")
+        Print(fn, "<NUM_DOC>" + sNumDoc + "</NUM_DOC>")
+        Print(fn, "<DATA_DOC>" + sDataDoc + "</DATA_DOC>")
+        Print(fn, "<dettagli>")
+        For i As Integer = 6 To nFine - 1
+            Dim vValori As New Dictionary(Of String, String)
+            For c As Integer = 0 To vColonne.Count - 1
+                vValori(vCampi(c)) = Trim(Mid(vRighe(i), vColonne(c).Index + 1, vColonne(c).Length))
+            Next
+            Print(fn, "<RIGA>")
+            For Each sCampo As String In {"MARCA", "ART", "DESC", "UN_MIS", "QTA", "PREZZO", "SC1", "SC2", "SC3", "PREZZO_SC", "NETTO", "IVA"}
+                Dim sValore As String = ""
+                vValori.TryGetValue(sCampo, sValore)
+                If sCampo = "DESC" Then sValore = Replace(Replace(VerificaXml(sValore), "<", "-"), ">", "-")
+                Print(fn, "<" + sCampo + ">" + sValore + "</" + sCampo + ">")
+            Next
+            Print(fn, "<DATI_ART/>")
+            Print(fn, "<DATI_ART_METEL>")
+            Print(fn, "</DATI_ART_METEL>")
+            Print(fn, "</RIGA>")
+        Next
+        Print(fn, "</dettagli>")
+        Print(fn, "</dataroot>")
+        FileClose(fn)
+        Return True
+    End Function
+
+    ' campo dell'XML DTV per l'intestazione di una colonna del tracciato ARGO ("" se non serve)
+    Private Shared Function CampoARGO(ByVal sIntestazione As String) As String
+        If sIntestazione.Contains("DESC") Then Return "DESC"
+        If sIntestazione.Contains("MARCA") Then Return "MARCA"
+        If sIntestazione.Contains("IVA") Then Return "IVA"
+        If sIntestazione.Contains("QUANT") Or sIntestazione.Contains("QTA") Or sIntestazione.Contains("Q.TA") Then Return "QTA"
+        If sIntestazione.Contains("PREZZO") Then Return "PREZZO"
+        If sIntestazione.Contains("IMPORTO") Or sIntestazione.Contains("NETTO") Then Return "NETTO"
+        If sIntestazione.StartsWith("SC") Then Return "SC1"
+        If sIntestazione = "UM" Or sIntestazione.Contains("U.M") Or sIntestazione.Contains("MIS") Then Return "UN_MIS"
+        If sIntestazione.Contains("ART") Or sIntestazione.Contains("COD") Or sIntestazione.StartsWith("VETTORE/") Then Return "ART"
+        Return ""
+    End Function
+
     Public Sub LeggiFileEmmePI(ByVal spNomeFile As String)
         Dim fn As Integer
         Dim xCodCnd As String = ""

@@ -381,6 +381,86 @@ Partial Public Class FrmImport
 
     End Sub
 
+    ''' <summary>
+    ''' Ricostruisce dt, una riga per file, e la mostra in dgDoc. I nomi DTV scritti dai lettori sono
+    ''' DTV&anno&numero&[data&]piva&fornitore.xml (fornitore 0: file B2B, il fornitore si cerca per
+    ''' partita iva); quelli che iniziano con "#" vengono dal cloud e non hanno la modalità LOCAL. La
+    ''' modalità delle righe PDF inizia con "*": si trascodificano con un clic sulla cella Fornitore.
+    ''' </summary>
+    Public Sub CaricaElencoFile(ByVal vFile As List(Of String), ByVal sModalita As String)
+        Dim vColonne() As String = {sColSel, sColPathFile, sColNomeFile, sColModalita, sColTipoDocumento, sColFornitore, sColPivaFornitore, sColRiferimenti, sColStato, sColTrac}
+        Dim vTitoli() As String = {sdColSel, sdColPathFile, sdColNomeFile, sdColModalita, sdColTipoDocumento, sdColFornitore, sdColPivaFornitore, sdColRiferimenti, sdColStato, sdColTrac}
+        dt = New DataTable("grid")
+        For Each sCol As String In vColonne
+            dt.Columns.Add(sCol, If(sCol = sColSel, GetType(Boolean), GetType(String)))
+        Next
+        For Each sFile As String In vFile
+            Dim sPath As String = "", sNome As String = ""
+            SeparaPathFile(sFile, sPath, sNome)
+            Dim oRiga As DataRow = dt.NewRow()
+            oRiga(sColSel) = False
+            oRiga(sColPathFile) = sPath
+            oRiga(sColNomeFile) = sNome
+            oRiga(sColModalita) = If(sNome.StartsWith("#"), "FTP", sModalita)
+            Dim vParti() As String = Path.GetFileNameWithoutExtension(sNome.TrimStart("#"c)).Split("&"c)
+            If sNome.EndsWith(".pdf", StringComparison.OrdinalIgnoreCase) Then
+                oRiga(sColModalita) = "*" & sModalita
+                oRiga(sColTipoDocumento) = "PDF"
+                oRiga(sColFornitore) = "Scegli il fornitore"
+                oRiga(sColStato) = "Da trascodificare"
+            ElseIf vParti(0).ToUpper = "MMAGVEND" AndAlso vParti.Length > 1 Then
+                ' vendite del periodo di un cliente: MMAGVEND&piva cliente&...
+                oRiga(sColTipoDocumento) = "VENDITE"
+                oRiga(sColPivaFornitore) = vParti(1)
+            ElseIf vParti(0).ToUpper = "DTV" AndAlso vParti.Length >= 5 Then
+                Dim nFornitore As Long = CLng(Val(vParti(vParti.Length - 1)))
+                oRiga(sColTipoDocumento) = "DDT"
+                oRiga(sColPivaFornitore) = vParti(vParti.Length - 2)
+                oRiga(sColRiferimenti) = "N. " & vParti(2) & If(vParti.Length > 5 AndAlso vParti(3) <> "", " del " & vParti(3).Replace("-", "/"), " / " & vParti(1))
+                ssql = "SELECT A.FORNITORE, A.RAG_SOC1, B.COD_TRA FROM ANAG_FOR AS A LEFT JOIN TAB_TRA_CLIFOR AS B ON A.FORNITORE = B.CLI_FOR "
+                If nFornitore <> 0 Then
+                    CreaRsAdo(ssql & " WHERE A.FORNITORE = ?", 2, False, nFornitore)
+                Else
+                    CreaRsAdo(ssql & " WHERE A.PART_IVA = ?", 2, False, vParti(vParti.Length - 2))
+                End If
+                If dtAdo.Rows.Count > 0 Then
+                    oRiga(sColFornitore) = DBT2T(dtAdo, 0, "RAG_SOC1")
+                    oRiga(sColTrac) = DBT2T(dtAdo, 0, "COD_TRA")
+                Else
+                    oRiga(sColStato) = "Fornitore non trovato"
+                End If
+                dtAdo.Dispose()
+            End If
+            dt.Rows.Add(oRiga)
+        Next
+        dgDoc.DataSource = dt
+        For i As Integer = 0 To vColonne.Length - 1
+            dgDoc.Columns(vColonne(i)).HeaderText = vTitoli(i)
+            dgDoc.Columns(vColonne(i)).ReadOnly = (vColonne(i) <> sColSel)
+        Next
+        dgDoc.AutoResizeColumns()
+    End Sub
+
+    'analizza i file della cartella locale
+    Private Sub cmdApriFolder_Click(sender As Object, e As EventArgs) Handles cmdApriFolder.Click
+        MouseP(Me, 1)
+        AnalizzapathLocale()
+        MouseP(Me, 0)
+    End Sub
+
+    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
+        Me.Close()
+    End Sub
+
+    ' scelta della cartella locale; mentre la finestra è aperta Activated non aggiorna l'elenco
+    Private Sub PictureBox4_Click(sender As Object, e As EventArgs) Handles PictureBox4.Click
+        Dim oScelta As New FolderBrowserDialog
+        oScelta.SelectedPath = TxtPathLocale.Text
+        bSalta = True
+        If oScelta.ShowDialog(Me) = DialogResult.OK Then TxtPathLocale.Text = oScelta.SelectedPath
+        bSalta = False
+    End Sub
+
     Private Function PercorsoInCartella(ByVal sPercorso As String, ByVal sCartella As String) As Boolean
         ' The trailing separator keeps "C:\in" from matching "C:\inbox\...". An empty folder is
         ' resolved as the current directory.

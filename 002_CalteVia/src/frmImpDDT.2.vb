@@ -183,46 +183,7 @@ Partial Public Class frmImpDDT
 
 #Region "Fornitura"
     Public Sub leggiParametriFtp()
-        sServerFTP = GetMyIni("CONNESSIONE", "FTPSERVER")
-        If sServerFTP = "" Then
-            WriMyIni("CONNESSIONE", "FTPSERVER", "")
-        End If
-        sUteFTP = GetMyIni("CONNESSIONE", "FTPUTENTE")
-        If sUteFTP = "" Then
-            WriMyIni("CONNESSIONE", "FTPUTENTE", "")
-        End If
-        Dim oEnc As New spEncrypt
-        sPwdCryptFTP = GetMyIni("CONNESSIONE", "FTPPWDCRYPT")
-        ' A plain-text password found in the ini is encrypted, saved, and its plain key is
-        ' blanked, so afterwards only the encrypted form is stored.
-        If sPwdCryptFTP = "" Then
-            sPwdFTP = GetMyIni("CONNESSIONE", "FTPPWD")
-            If sPwdFTP = "" Then
-                WriMyIni("CONNESSIONE", "FTPPWDCRYPT", " ")
-                WriMyIni("CONNESSIONE", "FTPPWD", " ")
-            Else
-                sPwdCryptFTP = oEnc.encryptString(sPwdFTP)
-                WriMyIni("CONNESSIONE", "FTPPWDCRYPT", sPwdCryptFTP)
-                WriMyIni("CONNESSIONE", "FTPPWD", "")
-            End If
-        Else
-            sPwdFTP = oEnc.decryptString(sPwdCryptFTP)
-        End If
-
-        sPathUsePassive = GetMyIni("CONNESSIONE", "FTPUSEPASSIVE")
-        If sPathUsePassive = "" Then
-            WriMyIni("CONNESSIONE", "FTPUSEPASSIVE", "SI")
-        End If
-        sPathUsePassive = UCase(sPathUsePassive)
-        If sPathUsePassive = "S" Then
-            sPathUsePassive = "SI"
-        End If
-
-        sPathB2B = GetMyIni("CONNESSIONE", "FTPPATHB2B")
-        If sPathB2B = "" Then
-            sPathB2B = "ftp.example/B2B/"
-            WriMyIni("CONNESSIONE", "FTPPATHB2B", sPathB2B)
-        End If
+        LeggiParametriFtpIni(sServerFTP, sUteFTP, sPwdFTP, sPwdCryptFTP, sPathUsePassive, sPathB2B)
     End Sub
 #End Region
 

@@ -9,7 +9,7 @@ Partial Public Class FrmImport
 
     Private Sub cmdVerificaVendite_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdVerificaVendite.Click
 
-        Dim FrmVerifVenditeZoo As New FrmVerifVenditeZoo
+        Dim FrmVerifVenditeZoo As New FrmVerificaConsegnato
 
         FrmVerifVenditeZoo.ShowDialog()
     End Sub
@@ -221,12 +221,6 @@ Partial Public Class FrmImport
 
         ScriviLOG("Fine verifica file", "4")
     End Sub
-
-    Public Function xmlT2T(ByVal spTesto As String) As String
-        ' XmlDocument has already decoded entities in InnerText, so this removes one more layer:
-        ' file text "&amp;amp;" reads as "&amp;" and becomes "&".
-        xmlT2T = Replace(spTesto, "&amp;", "&")
-    End Function
 
     Private Sub c_Archivia_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles c_Archivia.Click
         Dim spNomeFile As String
