@@ -10,7 +10,7 @@ Public Class TestMaschere
     <Test>
     Public Sub OgniMascheraSiCostruisceConTutteLeRisorse()
         Dim vMaschere As Type() = {GetType(frmListTab), GetType(frmListClienti), GetType(frmListMarche), GetType(fx31Mail),
-                                   GetType(CalteVia.FrmImport), GetType(CalteVia.FrmListTab), GetType(CalteVia.frmImpComm), GetType(CalteVia.FrmVerificaConsegnato),
+                                   GetType(CalteVia.FrmImport), GetType(CalteVia.frmImpDDT), GetType(CalteVia.frmExpDDT), GetType(CalteVia.frmImpVendite), GetType(CalteVia.FrmListTab), GetType(CalteVia.frmImpComm), GetType(CalteVia.FrmVerificaConsegnato),
                                    GetType(CalteVia.frmSyncrTab), GetType(CalteVia.frmVerifNAzoo), GetType(CalteVia.FrmAnalisiVenduto),
                                    GetType(CalteVia.FrmConservazione), GetType(CalteVia.Form2)}
         Dim vSorgenti = Directory.GetFiles(Path.Combine(AmbienteProva.CartellaRepo(), "001_valvaNor", "src"), "*.vb").

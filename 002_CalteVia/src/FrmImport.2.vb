@@ -44,6 +44,12 @@ Partial Public Class FrmImport
 
         '   --> Parametri Ftp x uscita
         leggiParametriFtp()
+        ' con un server FTP il "Verifica" del cloud (nascosto nella sua scheda) sta accanto ad Archivia
+        If sServerFTP <> "" Then
+            Me.Controls.Add(C_VerificaFtp)
+            C_VerificaFtp.Anchor = c_Archivia.Anchor
+            C_VerificaFtp.Location = New Point(c_Archivia.Left - C_VerificaFtp.Width - 6, c_Archivia.Top)
+        End If
 
         ' This must run before the customer and supplier queries below, because they join on
         ' TAB_TRA_CLIFOR and would miss links created here.

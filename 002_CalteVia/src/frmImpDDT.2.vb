@@ -190,4 +190,29 @@ Partial Public Class frmImpDDT
     Private Sub Button1_Click(sender As Object, e As System.EventArgs) Handles Button1.Click
         Me.Close()
     End Sub
+
+    ' la scelta resta nel parametro che Load legge
+    Private Sub k_aggiornaPrList_CheckedChanged(sender As Object, e As System.EventArgs) Handles k_aggiornaPrList.CheckedChanged
+        ScriviParametro("DDT_ACQUISTO", "AGGIORNA_PREZZO_LISTINO", If(k_aggiornaPrList.Checked, "SI", "NO"), "")
+    End Sub
+
+    ' Usa codice esistente: doppio clic su marca o articolo ART per scegliere l'articolo (FrmListTab)
+    Private Sub dgDDT_CellDoubleClick(sender As Object, e As DataGridViewCellEventArgs) Handles dgDDT.CellDoubleClick
+        If e.RowIndex < 0 OrElse e.ColumnIndex < 0 Then Exit Sub
+        Dim sColonna As String = dgDDT.Columns(e.ColumnIndex).Name
+        If (sColonna <> "MarcaART" And sColonna <> "ArticoloART") OrElse dgDDT.Rows(e.RowIndex).Cells("Azione").Value <> sC_codEsist Then Exit Sub
+        sGblCommarea = "SELECT A.MARCA, B.DESCRIZIONE, A.ARTICOLO, A.DESC_ART FROM ARTICOLI AS A LEFT JOIN TAB_MARCHE AS B ON A.MARCA = B.CODICE " &
+                       " WHERE A.NON_USARE = 0 ORDER BY A.MARCA, A.ARTICOLO"
+        Dim frm As New FrmListTab
+        frm.ShowDialog()
+        If sGblCommarea = "" Then Exit Sub
+        Dim vScelta() As String = sGblCommarea.Split("|"c)
+        sGblCommarea = ""
+        With dgDDT.Rows(e.RowIndex)
+            .Cells("MarcaART").Value = vScelta(0)
+            .Cells("DescMarcaART").Value = vScelta(1)
+            .Cells("ArticoloART").Value = vScelta(2)
+            .Cells("DescArtART").Value = vScelta(3)
+        End With
+    End Sub
 End Class

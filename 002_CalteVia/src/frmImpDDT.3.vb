@@ -369,14 +369,13 @@ Partial Public Class frmImpDDT
 
 
                 ' movimento di magazzino per l'articolo
-                If drDDT("MarcaART") <> "" And drDDT("ArticoloART") <> "" Then
+                If drDDT("MarcaART") <> "" And drDDT("ArticoloART") <> "" And dgDDT.Rows(ii).Cells("Azione").Value <> sC_Scarta Then
 
                     ' crea l'articolo/marche se non esiste nel database
 
                     sSQL = "SELECT * From TAB_MARCHE "
-                    ' This block does not test the row action, so a discarded row with brand and
-                    ' article still creates a missing brand or article. It also adds its quantity
-                    ' to stock.
+                    ' A discarded row (Scarta) creates no brand or article and leaves stock as it
+                    ' is, like the movement above.
                     sSQL = sSQL & " WHERE CODICE = " & T2DB(drDDT("MarcaART"))
                     CreaRsAdo(sSQL, 2, False)
                     ' A missing brand is created with the grid description and all percentages and

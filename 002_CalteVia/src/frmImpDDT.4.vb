@@ -684,7 +684,7 @@ Partial Public Class frmImpDDT
                 ' can match.
                 If Artt_TrovatoSuArtConv = False Then
 
-                    sSQL = "SELECT * " &
+                    sSQL = "SELECT B.MARCA, B.ARTICOLO, B.DESC_ART, B.UNITA_MIS, B.PREZZO_LIST, B.NUM_DEC, B.NON_USARE " &
                             "FROM ARTICOLI_FORN AS A INNER JOIN ARTICOLI AS B ON A.MARCA = B.MARCA AND A.ARTICOLO = B.ARTICOLO  "
                     sSQL = sSQL & " WHERE A.ART_FORN = " & T2DB(xs_Articolo)
                     sSQL = sSQL & " AND   A.FORNITORE = " & xnCodFornDDT
@@ -718,7 +718,7 @@ Partial Public Class frmImpDDT
 
                 If Artt_TrovatoSuArtConv = False Then
 
-                    sSQL = "SELECT * " &
+                    sSQL = "SELECT B.MARCA, B.ARTICOLO, B.DESC_ART, B.UNITA_MIS, B.PREZZO_LIST, B.NUM_DEC, B.NON_USARE " &
                             "FROM ARTICOLI_FORN AS A INNER JOIN ARTICOLI AS B ON A.MARCA = B.MARCA AND A.ARTICOLO = B.ARTICOLO  "
                     sSQL = sSQL & " WHERE A.ART_FORN = " & T2DB(xs_Articolo)
                     sSQL = sSQL & " AND   A.FORNITORE = " & xnCodFornDDT
@@ -1385,7 +1385,7 @@ Partial Public Class frmImpDDT
 
         tsLblFase.Text = "DDT letto correttamente, pronto per l'importazione"
         txtNumDoc.Text = xnNumDoc
-        txtDataDoc.Text = xdDataDoc
+        txtDataDoc.Value = CDate(xdDataDoc)
         txtFornitore.Text = xsRagSocDDT
         txtPivaForn.Text = spPivaForn
 

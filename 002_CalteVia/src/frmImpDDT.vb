@@ -30,6 +30,13 @@ Partial Public Class frmImpDDT
     Const sC_Inse As String = "Inserisci"
     Const sC_InseCod As String = "Inserisci con codice"
     Const sC_Scarta As String = "Scarta"
+    ' movimento dei DDT di acquisto (come in TAB_TIPO_BOLLE), magazzino e decimali di sconti e totali
+    Const sC_MovMagDTA As String = "DTA"
+    Const sC_Magazzino00 As String = "00"
+    Const sC_Deci2 As String = "2"
+    ' database per CreaRsAdo: 2 gestionale (CONTAB01), 4 listino Metel
+    Const eConGest As Byte = 2
+    Const eConMETELDBF As Byte = 4
 
     Public Sub New()
         InitializeComponent()

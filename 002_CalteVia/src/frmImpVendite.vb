@@ -623,23 +623,23 @@ Public Class frmImpVendite
         ' Runs backwards because rows may be deleted. Deleting a freshly added row removes it at
         ' once, and going backwards keeps the lower indices pointing at the same rows.
         For ii = dtVenR.Rows.Count - 1 To 0 Step -1
-            xPrezzo = dtVenR(ii).Item("PrezzoDDT")
+            xPrezzo = dtVenR.Rows(ii).Item("PrezzoDDT")
             xdrStato = ControllaDecimali(xPrezzo)
             ' The decimals used to round the net value are raised to at least 2.
             If Val(xdrStato) < "2" Then xdrStato = "2"
-            xSconto = dtVenR(ii).Item("PrSconDDT")
-            xQta = dtVenR(ii).Item("Qta")
+            xSconto = dtVenR.Rows(ii).Item("PrSconDDT")
+            xQta = dtVenR.Rows(ii).Item("Qta")
             ' Negative rows are unselected and shown red. Since Sel was just cleared, they add
             ' nothing to the total here. Their net value is computed only in not-compensated mode.
             If xQta < 0 Then
-                dtVenR(ii).Item("Sel") = False
+                dtVenR.Rows(ii).Item("Sel") = False
                 For jj = 0 To dtVenR.Columns.Count - 1
                     dgVen(jj, ii).Style.BackColor = Color.Red
                 Next
                 If o_Rientri_No_comp.Checked = True Then
                     xNetto = Arr(xSconto * xQta, xdrStato, 5)
-                    dtVenR(ii).Item("NettoVEND") = xNetto
-                    If dtVenR(ii).Item("Sel") = True Then xTotSel = xTotSel + xNetto
+                    dtVenR.Rows(ii).Item("NettoVEND") = xNetto
+                    If dtVenR.Rows(ii).Item("Sel") = True Then xTotSel = xTotSel + xNetto
                 End If
             Else
                 ' Not-compensated mode keeps only negative rows. The other mode keeps every row,
@@ -650,9 +650,9 @@ Public Class frmImpVendite
                 Else
                     ' Net = discounted unit price × quantity. Example: 83.79 × 3 = 251.37.
                     xNetto = Arr(xSconto * xQta, xdrStato, 5)
-                    dtVenR(ii).Item("NettoVEND") = xNetto
-                    If dtVenR(ii).Item("Sel") = True Then xTotSel = xTotSel + xNetto
-                    If dtVenR(ii).Item("QtaDDT") < dtVenR(ii).Item("Qta") Or dtVenR(ii).Item("Stato") = "ERR" Then
+                    dtVenR.Rows(ii).Item("NettoVEND") = xNetto
+                    If dtVenR.Rows(ii).Item("Sel") = True Then xTotSel = xTotSel + xNetto
+                    If dtVenR.Rows(ii).Item("QtaDDT") < dtVenR.Rows(ii).Item("Qta") Or dtVenR.Rows(ii).Item("Stato") = "ERR" Then
                         For jj = 0 To dtVenR.Columns.Count - 1
                             dgVen(jj, ii).Style.BackColor = Color.Yellow
                         Next
@@ -704,7 +704,7 @@ Public Class frmImpVendite
         ' Only selected rows with a nonzero quantity are written. RIGA is numbered 1, 2, … in grid
         ' order, counting written rows only.
         For ii = 0 To dtVenR.Rows.Count - 1
-            If dtVenR(ii).Item("Sel") = True And dtVenR(ii).Item("Qta") <> 0 Then
+            If dtVenR.Rows(ii).Item("Sel") = True And dtVenR.Rows(ii).Item("Qta") <> 0 Then
                 jj = jj + 1
                 xIdRiga = IncrNumAdo("****IDRIGA")
                 '
@@ -721,29 +721,29 @@ Public Class frmImpVendite
                 sSQL = sSQL & CLng(Val(txtNumFatt.Text)).ToString & " , "
                 sSQL = sSQL & T2DB(xMovimento) & ", "
                 sSQL = sSQL & nCliente.ToString & ", "
-                sSQL = sSQL & T2DB(dtVenR(ii).Item("Marca")) & ", "
-                sSQL = sSQL & T2DB(dtVenR(ii).Item("Articolo")) & ", "
+                sSQL = sSQL & T2DB(dtVenR.Rows(ii).Item("Marca")) & ", "
+                sSQL = sSQL & T2DB(dtVenR.Rows(ii).Item("Articolo")) & ", "
                 ' The warehouse is always written as "00".
                 sSQL = sSQL & T2DB("00") & ", "
-                sSQL = sSQL & T2DB(dtVenR(ii).Item("UnMisDDT")) & ", "
-                xQta = dtVenR(ii).Item("Qta")
+                sSQL = sSQL & T2DB(dtVenR.Rows(ii).Item("UnMisDDT")) & ", "
+                xQta = dtVenR.Rows(ii).Item("Qta")
                 ' Quantity is stored as an absolute value, so a return of -3 is written as 3.
                 If xQta < 0 Then xQta = xQta * -1
                 xDec = ControllaDecimali(xQta)
                 sSQL = sSQL & N2DB(xQta, xDec) & ", "
-                xPrezzo = dtVenR(ii).Item("PrezzoDDT")
+                xPrezzo = dtVenR.Rows(ii).Item("PrezzoDDT")
                 xDec = ControllaDecimali(xPrezzo)
                 ' Price decimals are at least 2. The same count rounds PREZZO_UNIT_SC and is
                 ' stored in NDEC.
                 If Val(xDec) < 2 Then xDec = "2"
                 sSQL = sSQL & N2DB(xPrezzo, xDec) & ", "
-                sSQL = sSQL & N2DB(dtVenR(ii).Item("PrSconDDT"), xDec) & ", "
+                sSQL = sSQL & N2DB(dtVenR.Rows(ii).Item("PrSconDDT"), xDec) & ", "
                 sSQL = sSQL & T2DB(xDec) & ", "
-                sSQL = sSQL & N2DB(dtVenR(ii).Item("Sc1DDT"), "2") & ", "
-                sSQL = sSQL & N2DB(dtVenR(ii).Item("Sc2DDT"), "2") & ", "
-                sSQL = sSQL & N2DB(dtVenR(ii).Item("Sc3DDT"), "2") & ", "
-                sSQL = sSQL & T2DB(dtVenR(ii).Item("CodIvaDDT")) & ", "
-                sSQL = sSQL & T2DB(dtVenR(ii).Item("DescArticolo")) & ", "
+                sSQL = sSQL & N2DB(dtVenR.Rows(ii).Item("Sc1DDT"), "2") & ", "
+                sSQL = sSQL & N2DB(dtVenR.Rows(ii).Item("Sc2DDT"), "2") & ", "
+                sSQL = sSQL & N2DB(dtVenR.Rows(ii).Item("Sc3DDT"), "2") & ", "
+                sSQL = sSQL & T2DB(dtVenR.Rows(ii).Item("CodIvaDDT")) & ", "
+                sSQL = sSQL & T2DB(dtVenR.Rows(ii).Item("DescArticolo")) & ", "
                 sSQL = sSQL & T2DB("V") & ", "
                 '
                 xNetto = dbN2N(dtVenR, ii, "NettoVEND")
@@ -751,40 +751,40 @@ Public Class frmImpVendite
                 If xNetto < 0 Then xNetto = xNetto * -1
                 sSQL = sSQL & N2DB(xNetto, "2") & ", "
                 '
-                sSQL = sSQL & T2DB(dtVenR(ii).Item("AnnoDDT")) & ", "
-                sSQL = sSQL & N2DB(dtVenR(ii).Item("NroRegDDT"), "0") & ", "
-                sSQL = sSQL & N2DB(dtVenR(ii).Item("IdRigaDDT"), "0") & ") "
+                sSQL = sSQL & T2DB(dtVenR.Rows(ii).Item("AnnoDDT")) & ", "
+                sSQL = sSQL & N2DB(dtVenR.Rows(ii).Item("NroRegDDT"), "0") & ", "
+                sSQL = sSQL & N2DB(dtVenR.Rows(ii).Item("IdRigaDDT"), "0") & ") "
                 Call DbAgg(sSQL, 2)
                 '
                 ' Inserisco la relazione Vendita/Fattura
                 '
                 sSQL = "INSERT INTO BOLLED_FVENDD ( ANNO, NRO_REG, IDRIGA, ANNO_FATT, NRO_INT_FATT, IDRIGA_FATT, QTA, QTA_FATT ) VALUES ( "
-                sSQL = sSQL & T2DB(dtVenR(ii).Item("AnnoDDT")) & ", "
-                sSQL = sSQL & N2DB(dtVenR(ii).Item("NroRegDDT"), "0") & ", "
-                sSQL = sSQL & N2DB(dtVenR(ii).Item("IdRigaDDT"), "0") & ", "
+                sSQL = sSQL & T2DB(dtVenR.Rows(ii).Item("AnnoDDT")) & ", "
+                sSQL = sSQL & N2DB(dtVenR.Rows(ii).Item("NroRegDDT"), "0") & ", "
+                sSQL = sSQL & N2DB(dtVenR.Rows(ii).Item("IdRigaDDT"), "0") & ", "
                 sSQL = sSQL & T2DB(txtAnnoFatt.Text) & ", "
                 sSQL = sSQL & xNumInt.ToString & ", "
                 sSQL = sSQL & xIdRiga.ToString & ", "
-                xQta = dtVenR(ii).Item("QtaDDT")
+                xQta = dtVenR.Rows(ii).Item("QtaDDT")
                 xDec = ControllaDecimali(xQta)
                 sSQL = sSQL & N2DB(xQta, xDec) & ", "
-                xQta = dtVenR(ii).Item("Qta")
+                xQta = dtVenR.Rows(ii).Item("Qta")
                 xDec = ControllaDecimali(xQta)
                 sSQL = sSQL & N2DB(xQta, xDec) & ") "
                 '
                 ' Aggiorno la quantita' nel progressivo del doc. acquisto
                 '
                 sSQL = "SELECT SUM (QTA_FATT)  AS QTAFATT FROM BOLLED_FVENDD "
-                sSQL = sSQL & " WHERE ANNO  = " & T2DB(dtVenR(ii).Item("AnnoDDT"))
-                sSQL = sSQL & " AND   NRO_REG  = " & dtVenR(ii).Item("NroRegDDT")
-                sSQL = sSQL & " AND   IDRIGA  = " & dtVenR(ii).Item("IdRigaDDT")
+                sSQL = sSQL & " WHERE ANNO  = " & T2DB(dtVenR.Rows(ii).Item("AnnoDDT"))
+                sSQL = sSQL & " AND   NRO_REG  = " & dtVenR.Rows(ii).Item("NroRegDDT")
+                sSQL = sSQL & " AND   IDRIGA  = " & dtVenR.Rows(ii).Item("IdRigaDDT")
                 '
                 ' Aggiorno la quantita' vendita/resso portata in acquisto nel doc. vendita
                 '
                 sSQL = "UPDATE BOLLED SET QTA_VEND = " & N2DB(xQta, xDec)
-                sSQL = sSQL & " WHERE ANNO  = " & T2DB(dtVenR(ii).Item("AnnoDDT"))
-                sSQL = sSQL & " AND   NRO_REG  = " & dtVenR(ii).Item("NroRegDDT")
-                sSQL = sSQL & " AND   IDRIGA  = " & dtVenR(ii).Item("IdRigaDDT")
+                sSQL = sSQL & " WHERE ANNO  = " & T2DB(dtVenR.Rows(ii).Item("AnnoDDT"))
+                sSQL = sSQL & " AND   NRO_REG  = " & dtVenR.Rows(ii).Item("NroRegDDT")
+                sSQL = sSQL & " AND   IDRIGA  = " & dtVenR.Rows(ii).Item("IdRigaDDT")
             End If
         Next
         ' The commit comes after all lines are written, so a failure partway through leaves
@@ -817,7 +817,7 @@ Public Class frmImpVendite
         For ii = 0 To dtVenR.Rows.Count - 1
             xStrRiga = ""
             For jj = 0 To dtVenR.Columns.Count - 1
-                xStrRiga = xStrRiga & dtVenR(ii).Item(jj).ToString & "|"
+                xStrRiga = xStrRiga & dtVenR.Rows(ii).Item(jj).ToString & "|"
             Next
             sr.WriteLine(xStrRiga)
         Next
@@ -831,12 +831,12 @@ Public Class frmImpVendite
         Dim xNetto As Decimal
         Dim xTotSel As Decimal
         For ii = 0 To dtVenR.Rows.Count - 1
-            If IsDBNull(dtVenR(ii).Item("NettoVEND")) Then
+            If IsDBNull(dtVenR.Rows(ii).Item("NettoVEND")) Then
                 xNetto = 0
             Else
-                xNetto = dtVenR(ii).Item("NettoVEND")
+                xNetto = dtVenR.Rows(ii).Item("NettoVEND")
             End If
-            If dtVenR(ii).Item("Sel") = True Then xTotSel = xTotSel + xNetto
+            If dtVenR.Rows(ii).Item("Sel") = True Then xTotSel = xTotSel + xNetto
         Next
         txtTotSel.Text = N2TP(xTotSel, 2)
     End Sub

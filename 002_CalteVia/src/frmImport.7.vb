@@ -288,6 +288,49 @@ Partial Public Class FrmImport
         End If
     End Sub
 
+    ' Importa: il documento della riga corrente va alla sua maschera d'importazione
+    Private Sub c_Import_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles c_Import.Click
+        If dgDoc.CurrentRow Is Nothing Then Exit Sub
+        Dim oRiga As DataGridViewRow = dgDoc.CurrentRow
+        Dim sModalita As String = oRiga.Cells(sColModalita).Value.ToString()
+        Dim sNomeFile As String = oRiga.Cells(sColNomeFile).Value.ToString()
+        Dim sFile As String = oRiga.Cells(sColPathFile).Value & "\" & sNomeFile
+        If sModalita.StartsWith("*") Then
+            MsgBox("Il file PDF va prima trascodificato: fare clic sulla cella Fornitore della sua riga.", MsgBoxStyle.Exclamation, Me.Text)
+        ElseIf oRiga.Cells(sColTipoDocumento).Value.ToString() = "VENDITE" Then
+            sGblCommarea = oRiga.Cells(sColPivaFornitore).Value & "|" & sFile
+            Dim frm As New frmImpVendite
+            frm.ShowDialog()
+        ElseIf oRiga.Cells(sColTipoDocumento).Value.ToString() = "DDT" Then
+            ReplaceSpecialChars(sFile)
+            ' il codice del fornitore è l'ultima parte del nome; se è 0 vale la partita iva
+            Dim sFornitore As String = Path.GetFileNameWithoutExtension(sNomeFile).Split("&"c).Last()
+            If Val(sFornitore) = 0 Then sFornitore = oRiga.Cells(sColPivaFornitore).Value.ToString()
+            sGblCommarea = sModalita & "|" & sFornitore & "|" & sFile & "|" & oRiga.Cells(sColTrac).Value.ToString()
+            Dim frm As New frmImpDDT
+            frm.ShowDialog()
+            AnalizzapathLocale()
+        End If
+    End Sub
+
+    ' cloud: scarica i DTV della società da <FTPPATHB2B><P.IVA>/ nella cartella locale come "#"+nome
+    Private Sub C_VerificaFtp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles C_VerificaFtp.Click
+        Dim sCartellaRemota As String = sPathB2B & sPartIvaSoc & "/"
+        Dim oFtp As New valvaNor.Utilities.FTP.FTPclient(sServerFTP, sUteFTP, sPwdFTP)
+        Dim vScaricati As New List(Of String)
+        MouseP(Me, 1)
+        sPathFileTemp = TxtPathLocale.Text
+        For Each sNome As String In oFtp.FtpListDirectory(sCartellaRemota)
+            If sNome.StartsWith("DTV&", StringComparison.OrdinalIgnoreCase) And sNome.EndsWith(".xml", StringComparison.OrdinalIgnoreCase) Then
+                ScriviLOG("MSG - scarico da FTP " & sCartellaRemota & sNome, "4")
+                If oFtp.Download(sCartellaRemota & sNome, sPathFileTemp & "\#" & sNome, True) Then vScaricati.Add(sPathFileTemp & "\#" & sNome)
+            End If
+        Next
+        CaricaElencoFile(vScaricati, "FTP")
+        lblAzione.Text = "Documenti scaricati dal cloud: " & vScaricati.Count.ToString()
+        MouseP(Me, 0)
+    End Sub
+
     Private Sub cmdVerifNA_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdVerifNA.Click
         Dim FrmVerifNA As New frmVerifNAzoo
 
