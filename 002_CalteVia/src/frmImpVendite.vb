@@ -422,8 +422,13 @@ Public Class frmImpVendite
             sSQL = sSQL & " WHERE A.MARCA = " & T2DB(xMarca)
             sSQL = sSQL & " AND   A.ARTICOLO = " & T2DB(xArticolo)
             sSQL = sSQL & " AND   B.CLIENTE = " & Str(nCliente)
-            sSQL = sSQL & " AND   (A.QTA_VEND < A.QTA  OR A.QTA_VEND IS NULL) "
-            sSQL = sSQL & " ORDER BY A.ANNO, A.NRO_REG, A.IDRIGA "
+            If o_Rientri_No_comp.Checked = True Then
+                sSQL = sSQL & " AND   (A.QTA_VEND > 0) "
+                sSQL = sSQL & " ORDER BY A.ANNO DESC, A.NRO_REG DESC, A.IDRIGA "
+            Else
+                sSQL = sSQL & " AND   (A.QTA_VEND < A.QTA  OR A.QTA_VEND IS NULL) "
+                sSQL = sSQL & " ORDER BY A.ANNO, A.NRO_REG, A.IDRIGA "
+            End If
             Call CreaRsAdo(sSQL, 2, False)
             ' Same fallback as inside the loop: newest line, marked ERR.
             If dtAdo.Rows.Count = 0 Then
@@ -568,8 +573,7 @@ Public Class frmImpVendite
                     ' e lo esco il forzato
                     '
                     iAdo = iAdo + 1
-                    ' Unlike the loop version, the extra remainder row here keeps Stato empty
-                    ' unless the units mismatch.
+                    ' As in the loop, the extra remainder row is flagged ERR.
                     If iAdo > dtAdo.Rows.Count - 1 Then
                         If xQta <> 0 Then
                             iAdo = dtAdo.Rows.Count - 1
@@ -594,14 +598,14 @@ Public Class frmImpVendite
                             If xUnMis <> xdbUnMis Then
                                 If (xUnMis = "NR" Or xUnMis = "PZ") And (xdbUnMis = "NR" Or xdbUnMis = "PZ") Then
                                     xStato = True
-                                    xTrovato = ""
+                                    xTrovato = "ERR"
                                 Else
                                     xStato = False
                                     xTrovato = "ERR"
                                 End If
                             Else
                                 xStato = True
-                                xTrovato = ""
+                                xTrovato = "ERR"
                             End If
                             xdrTrovatoConto = True
                             dtVenR.Rows.Add(xStato, xTrovato, xMarca, xDescMarca, xArticolo, xDescArticolo, xUnMis, xQta, xdbAnno, _
@@ -771,6 +775,7 @@ Public Class frmImpVendite
                 xQta = dtVenR.Rows(ii).Item("Qta")
                 xDec = ControllaDecimali(xQta)
                 sSQL = sSQL & N2DB(xQta, xDec) & ") "
+                Call DbAgg(sSQL, 2)
                 '
                 ' Aggiorno la quantita' nel progressivo del doc. acquisto
                 '
@@ -778,6 +783,10 @@ Public Class frmImpVendite
                 sSQL = sSQL & " WHERE ANNO  = " & T2DB(dtVenR.Rows(ii).Item("AnnoDDT"))
                 sSQL = sSQL & " AND   NRO_REG  = " & dtVenR.Rows(ii).Item("NroRegDDT")
                 sSQL = sSQL & " AND   IDRIGA  = " & dtVenR.Rows(ii).Item("IdRigaDDT")
+                Call CreaRsAdo(sSQL, 2, False)
+                xQta = dbN2N(dtAdo, 0, "QTAFATT")
+                xDec = ControllaDecimali(xQta)
+                dtAdo.Dispose()
                 '
                 ' Aggiorno la quantita' vendita/resso portata in acquisto nel doc. vendita
                 '
@@ -785,6 +794,7 @@ Public Class frmImpVendite
                 sSQL = sSQL & " WHERE ANNO  = " & T2DB(dtVenR.Rows(ii).Item("AnnoDDT"))
                 sSQL = sSQL & " AND   NRO_REG  = " & dtVenR.Rows(ii).Item("NroRegDDT")
                 sSQL = sSQL & " AND   IDRIGA  = " & dtVenR.Rows(ii).Item("IdRigaDDT")
+                Call DbAgg(sSQL, 2)
             End If
         Next
         ' The commit comes after all lines are written, so a failure partway through leaves
@@ -841,6 +851,18 @@ Public Class frmImpVendite
         txtTotSel.Text = N2TP(xTotSel, 2)
     End Sub
 
+    Private Sub cmdDesel_Click(sender As Object, e As EventArgs) Handles cmdDesel.Click
+        For i As Integer = 0 To dtVenR.Rows.Count - 1
+            dtVenR.Rows(i).Item("Sel") = False
+        Next
+        dgVen.Refresh()
+        Call CalcolaTotRigheSel()
+    End Sub
+
+    Private Sub cmdAgg_Click(sender As Object, e As EventArgs) Handles cmdAgg.Click
+        Call CaricaVenditePeriodo(sPivaCli, sNomeFile)
+    End Sub
+
     Private Sub cmdSel_Click(sender As Object, e As EventArgs) Handles cmdSel.Click
         For i As Integer = 0 To dtVenR.Rows.Count - 1
             dtVenR.Rows(i).Item("Sel") = True
@@ -858,7 +880,7 @@ Public Class frmImpVendite
 
     ''' <summary>
     ''' Rewrites the file in place so that every "&amp;" becomes "&amp;amp;", which XmlDocument.Load
-    ''' requires. Example: "A&amp;B" becomes "A&amp;amp;B".
+    ''' requires; one already written as "&amp;amp;" stays. Example: "A&amp;B" becomes "A&amp;amp;B".
     ''' </summary>
     Private Sub ReplaceSpecialChars(ByVal spNomeFile As String)
         '
@@ -903,7 +925,7 @@ Public Class frmImpVendite
                 ' the inserted "&amp;", so it is not matched again and the loop can end.
                 ReadPos = InStr(ReadPos + 1, s, "&")
                 If ReadPos > 0 Then
-                    ss = "&amp;"
+                    ss = If(Mid(s, ReadPos, 5) = "&amp;", "&", "&amp;")
                 End If
                 If ReadPos > 0 Then
                     s = Mid(s, 1, ReadPos - 1) & ss & Mid(s, ReadPos + 1)
