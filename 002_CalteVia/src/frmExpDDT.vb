@@ -622,10 +622,10 @@ Public Class frmExpDDT
             vsDataEspDDT(iCount) = DB2DATE(dtAdo, iAdo, "DATA_SPED")
 
 
-            ' Cerco codice partita IVA cliente
+            ' Cerco codice partita IVA cliente (il file ha il nome dato dall'esportazione)
             sFileDDT = "DTV&" & DBT2T(dtAdo, iAdo, "ANNO") & "&" & _
                        dbN2T(dtAdo, iAdo, "NRO_REG", "0") & "&" & _
-                       sPartIvaSoc & ".xml"
+                       sPartIvaSoc & "&0.xml"
 
             sPartIvaCli = DBT2T(dtAdo, iAdo, "PART_IVA")
             If sPartIvaCli.Trim = "" Then
@@ -714,11 +714,12 @@ Public Class frmExpDDT
 
     Private Sub PictureBox1_Click(sender As Object, e As EventArgs) Handles pctPulisciDate.Click
         ' Restores the " " sentinel, so both date filters are dropped from the next search.
-        txtDataDa.Text = ""
+        ' (Value = Now is what Text = "" does on Windows; Mono's DateTimePicker refuses an empty Text.)
+        txtDataDa.Value = Now
         txtDataDa.Format = DateTimePickerFormat.Custom
         txtDataDa.CustomFormat = " "
 
-        txtDataA.Text = ""
+        txtDataA.Value = Now
         txtDataA.Format = DateTimePickerFormat.Custom
         txtDataA.CustomFormat = " "
     End Sub
