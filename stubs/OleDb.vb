@@ -4,7 +4,8 @@
 ' resta com'è e viene tradotto: testi tra virgolette doppie, date #MM/dd/yyyy#, date in testo
 ' italiano date a colonne data (salvate come numeri OLE Automation, come fa Jet), MID, "+" tra
 ' testi, SELECT * INTO ... IN 'file'. Le colonne data tornano DateTime, le Sì/No Boolean, i nomi
-' ripetuti di un SELECT * su più tabelle tornano come alias.NOME. Parametri posizionali "?".
+' ripetuti di un SELECT * su più tabelle tornano come alias.NOME, le espressioni senza alias come
+' ExprNNNN. Parametri posizionali "?".
 ' Compilato sia in valvaNor sia in CalteVia.
 Imports System.IO
 Imports System.Text
@@ -263,6 +264,8 @@ Namespace Global.System.Data.OleDb
             Dim vNomi(r.FieldCount - 1) As String
             For i As Integer = 0 To r.FieldCount - 1
                 vNomi(i) = r.GetName(i)
+                ' un'espressione senza alias si chiama ExprNNNN, come in Jet
+                If Not Regex.IsMatch(vNomi(i), "^\w+$") Then vNomi(i) = "Expr" & (1000 + i).ToString()
             Next
             If vNomi.Distinct(StringComparer.OrdinalIgnoreCase).Count() = vNomi.Length Then Return vNomi
             Dim vQualif As New List(Of String)

@@ -7,9 +7,15 @@ Imports System.Globalization
 ' designer legge con resources.GetObject (una chiave mancante darebbe un'immagine vuota in silenzio).
 <TestFixture>
 Public Class TestMaschere
+    <OneTimeSetUp>
+    Public Sub Prepara()
+        ' alcune maschere leggono il database già nel costruttore (frmListMarche)
+        Dim oAmb As New AmbienteProva()
+    End Sub
+
     <Test>
     Public Sub OgniMascheraSiCostruisceConTutteLeRisorse()
-        Dim vMaschere As Type() = {GetType(frmListTab), GetType(frmListClienti), GetType(frmListMarche), GetType(fx31Mail),
+        Dim vMaschere As Type() = {GetType(valvaNor.frmListTab), GetType(valvaNor.frmListClienti), GetType(valvaNor.frmListMarche), GetType(valvaNor.fx31Mail),
                                    GetType(CalteVia.FrmImport), GetType(CalteVia.frmImpDDT), GetType(CalteVia.frmExpDDT), GetType(CalteVia.frmImpVendite), GetType(CalteVia.FrmListTab), GetType(CalteVia.frmImpComm), GetType(CalteVia.FrmVerificaConsegnato),
                                    GetType(CalteVia.frmSyncrTab), GetType(CalteVia.frmVerifNAzoo), GetType(CalteVia.FrmAnalisiVenduto),
                                    GetType(CalteVia.FrmConservazione), GetType(CalteVia.Form2)}

@@ -84,7 +84,7 @@ Public Class frmListTab
     Private Sub txtCerca_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtCerca.TextChanged
         Dim nLen As Long
         ' With no column chosen, the search uses a column named DESCRIZIONE, or else the first
-        ' column, and is always treated as text.
+        ' column, with that column's type taken from its Tag, as a header click does.
         If sColonnaSel = "" Then
             For Each ocol As DataGridViewColumn In DgListTab.Columns
                 If ocol.Name.ToUpper = "DESCRIZIONE" Then
@@ -94,6 +94,7 @@ Public Class frmListTab
             If sColonnaSel = "" Then
                 sColonnaSel = DgListTab.Columns(0).Name
             End If
+            sTipoColonnaSel = DgListTab.Columns(sColonnaSel).Tag
             lblCerca.Text = "Cerca in " & sColonnaSel
         End If
 

@@ -472,11 +472,15 @@ Partial Public Class FrmImport
         sDocAnno = ""
 
 
-        sAPIurlServizio = "https://api.trascodifica.example:443"
+        ' indirizzo e credenziali del servizio dalla sezione TRASCODIFICA dell'ini
+        sAPIurlServizio = GetMyIni("TRASCODIFICA", "URL")
+        If sAPIurlServizio = "" Then sAPIurlServizio = "https://api.trascodifica.example:443"
         sAPImetodoAutenticazione = "v1/auth"
         sAPImetodoUpload = "v1/upload"
-        sAPIuser = "<API_USER>"
-        sAPIpassword = "<API_PASSWORD>"
+        sAPIuser = GetMyIni("TRASCODIFICA", "UTENTE")
+        If sAPIuser = "" Then sAPIuser = "<API_USER>"
+        sAPIpassword = GetMyIni("TRASCODIFICA", "PASSWORD")
+        If sAPIpassword = "" Then sAPIpassword = "<API_PASSWORD>"
 
         jData.Add("username", sAPIuser)
         jData.Add("password", sAPIpassword)
