@@ -30,6 +30,14 @@ Public Class AmbienteProva
         Assert.AreEqual(0, p.ExitCode, "sqlite3 " & sSchema)
     End Sub
 
+    ' risultato di una query con sqlite3 (per guardare un database che il programma non ha aperto)
+    Public Shared Function Sqlite3(ByVal sFile As String, ByVal sSql As String) As String
+        Dim p As Process = Process.Start(New ProcessStartInfo("sqlite3", """" & sFile & """ """ & sSql & """") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        Dim s As String = p.StandardOutput.ReadToEnd().Trim()
+        p.WaitForExit()
+        Return s
+    End Function
+
     Public Shared Function CartellaRepo() As String
         Dim d As New DirectoryInfo(TestContext.CurrentContext.TestDirectory)
         While Not Directory.Exists(Path.Combine(d.FullName, "002_CalteVia"))

@@ -11,7 +11,15 @@ Public Class FrmAnalisiVenduto
     Dim iTipoRiga, iCliente, iRagSoc, iAnnoDoc, iNumDoc, iDataDoc As Integer
     Dim iMarca, iArticolo, iDescArt As Integer
     Dim iMaxCols As Integer
+    Private vCliCod As New List(Of Integer)
+
     Private Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+        ' clienti nella combo, come in FrmVerificaConsegnato
+        valvaNor.Globale.CreaRsAdo("SELECT CLIENTE , RAG_SOC1 FROM ANAG_CLI WHERE OBSOLETO = 0 ORDER BY RAG_SOC1 ", 2, False)
+        For Each oRiga As DataRow In valvaNor.Globale.dtAdo.Rows
+            vCliCod.Add(oRiga("CLIENTE"))
+            cmbCliente.Items.Add(oRiga("RAG_SOC1"))
+        Next
         Me.txtDataA.Value = Now()
         txtDataDa.Format = DateTimePickerFormat.Custom
         ' A single-space format shows the field blank; ValueChanged switches back to the short
@@ -80,18 +88,29 @@ Public Class FrmAnalisiVenduto
         sSql = "SELECT A.CLIENTE, C.RAG_SOC1, A.ANNO, A.NRO_DOC, A.DATA_DOC, B.MARCA, B.ARTICOLO, D.DESC_ART "
         sSql = sSql & " FROM (((FVENDT A INNER JOIN FVENDD B ON A.ANNO = B.ANNO AND A.NRO_INT = B.NRO_INT) "
         sSql = sSql & " INNER JOIN ANAG_CLI AS C ON C.CLIENTE = A.CLIENTE) "
-        sSql = sSql & " INNER JOIN ARTICOLI AS D ON D.MARCA = B.MARCA AND D.ARTICOLO = B.ARTICOLO AND D.MAGAZZINO = B.MAGAZZINO) "
-        valvaNor.Globale.CreaRsAdo(sSql, 2, False)
+        sSql = sSql & " INNER JOIN ARTICOLI AS D ON D.MARCA = B.MARCA AND D.ARTICOLO = B.ARTICOLO AND D.MAGAZZINO = B.MAGAZ) "
+        ' cliente scelto e date Dal (se impostata) / Al, come parametri
+        Dim vParametri As New List(Of Object)
+        sSql = sSql & " WHERE 1 = 1 "
+        If cmbCliente.SelectedIndex >= 0 Then
+            sSql = sSql & " AND A.CLIENTE = ? "
+            vParametri.Add(vCliCod(cmbCliente.SelectedIndex))
+        End If
+        If txtDataDa.Format <> DateTimePickerFormat.Custom Then
+            sSql = sSql & " AND A.DATA_DOC >= ? "
+            vParametri.Add(txtDataDa.Value.Date)
+        End If
+        sSql = sSql & " AND A.DATA_DOC < ? "
+        vParametri.Add(txtDataA.Value.Date.AddDays(1))
+        valvaNor.Globale.CreaRsAdo(sSql, 2, False, vParametri.ToArray())
         ' Rebuilt on every click, so earlier results are discarded.
         InizializzaDT()
 
         ' Shared row cursor; reset so reading starts from the first row of dtAdo.
         valvaNor.Globale.iAdo = 0
         While valvaNor.Globale.iAdo < valvaNor.Globale.dtAdo.Rows.Count
-            DT.Rows.Add(valvaNor.Globale.DBT2T(valvaNor.Globale.dtAdo, valvaNor.Globale.iAdo, "RAG_SOC1"),
-                        valvaNor.Globale.DBT2T(valvaNor.Globale.dtAdo, valvaNor.Globale.iAdo, "MARCA"),
-                        valvaNor.Globale.DBT2T(valvaNor.Globale.dtAdo, valvaNor.Globale.iAdo, "ARTICOLO"),
-                        valvaNor.Globale.DBT2T(valvaNor.Globale.dtAdo, valvaNor.Globale.iAdo, "DESC_ART"))
+            ' gli 8 valori della query, nell'ordine delle colonne (CodCli ... Descrizione)
+            DT.Rows.Add(valvaNor.Globale.dtAdo.Rows(valvaNor.Globale.iAdo).ItemArray)
             valvaNor.Globale.iAdo = valvaNor.Globale.iAdo + 1
         End While
         ' Bound only after filling, so the grid shows the complete table.

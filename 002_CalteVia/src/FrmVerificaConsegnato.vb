@@ -113,13 +113,17 @@ Public Class FrmVerificaConsegnato
         FineFatt = False
         h = 0
         m = 0
-        ' This is a merge over two sorted lists, and it stops as soon as either list is used up.
-        While Not (FineVen Or FineFatt)
-            If i >= dtVen.Rows.Count Then FineVen = True
+        ' This is a merge over two sorted lists. It runs until both are used up, over the delivered
+        ' rows only (the k read before any "* " row is appended): those that no invoice reaches
+        ' keep their whole delivered quantity.
+        While Not (FineVen And FineFatt)
+            If i >= k Then FineVen = True
             If j >= valvaNor.Globale.dtAdo.Rows.Count Then FineFatt = True
             If FineVen Then
                 j = j + 1       'consuma fatture senza bolle
             ElseIf FineFatt Then
+                dtVen.Rows(i)("QtaFatt") = 0
+                dtVen.Rows(i)("QtaRes") = dbN2N(dtVen, i, "QtaCons")
                 i = i + 1
             ElseIf Trim(DBT2T(dtVen, i, "MARCA")) = Trim(DBT2T(valvaNor.Globale.dtAdo, j, "MARCA")) And Trim(DBT2T(dtVen, i, "ARTICOLO")) = Trim(DBT2T(valvaNor.Globale.dtAdo, j, "ARTICOLO")) Then
                 dtVen.Rows(i)("QtaFatt") = dbN2N(valvaNor.Globale.dtAdo, j, "QtaFatt")
@@ -174,7 +178,7 @@ Public Class FrmVerificaConsegnato
                 ' Credited quantity reduces the invoiced one, for example 7 invoiced and 2
                 ' credited gives 5.
                 dtVen.Rows(i)("QtaFatt") = dtVen.Rows(i)("QtaFatt") - dbN2N(valvaNor.Globale.dtAdo, j, "QtaFatt")
-                dtVen.Rows(i)("QtaRes") = dbN2N(dtVen, i, "QtaCons") + dbN2N(dtVen, i, "QtaFatt")
+                dtVen.Rows(i)("QtaRes") = dbN2N(dtVen, i, "QtaCons") - dbN2N(dtVen, i, "QtaFatt")
                 i = i + 1
                 j = j + 1
             ElseIf Trim(DBT2T(dtVen, i, "MARCA")) = Trim(DBT2T(valvaNor.Globale.dtAdo, j, "MARCA")) And Trim(DBT2T(dtVen, i, "ARTICOLO")) < Trim(DBT2T(valvaNor.Globale.dtAdo, j, "ARTICOLO")) _
@@ -226,6 +230,10 @@ Public Class FrmVerificaConsegnato
         Me.Cursor = Cursors.Default
     End Sub
 
+    Private Sub cmdEsci_Click(sender As Object, e As EventArgs) Handles cmdEsci.Click
+        Me.Close()
+    End Sub
+
     Private Sub cmdExcel_Click(sender As Object, e As EventArgs) Handles cmdExcel.Click
 
         ' Excel pastes from the clipboard, so the copy must come first. CreateObject needs Excel
@@ -244,13 +252,13 @@ Public Class FrmVerificaConsegnato
     Private Sub CopyDataGridViewToClipboard(ByRef dgv As DataGridView)
         Dim stCol As String = ""
         Dim stRow As String = ""
-        Dim col As DataGridViewColumn = dgv.Columns.GetFirstColumn(DataGridViewElementStates.Visible)
+        ' The visible columns in display order (Mono does not implement GetFirstColumn/GetNextColumn).
+        Dim vColonne As List(Of DataGridViewColumn) = dgv.Columns.Cast(Of DataGridViewColumn)().Where(Function(c) c.Visible).OrderBy(Function(c) c.DisplayIndex).ToList()
 
-        ' This needs at least one visible column, because col.HeaderText is read before any check.
-        Do
+        ' This needs at least one visible column, because the last tab is cut below.
+        For Each col As DataGridViewColumn In vColonne
             stCol &= col.HeaderText + vbTab
-            col = dgv.Columns.GetNextColumn(col, DataGridViewElementStates.Visible, DataGridViewElementStates.None)
-        Loop While col IsNot Nothing
+        Next
 
         ' Elimino l'ultimo tab
         stCol = stCol.Substring(0, stCol.Length - 1)
@@ -259,18 +267,16 @@ Public Class FrmVerificaConsegnato
         stCol &= System.Environment.NewLine
 
         Dim row As DataGridViewRow
-        ' stRow keeps growing across all rows. Only col is reset for each row.
+        ' stRow keeps growing across all rows.
         For Each row In dgv.Rows
             ' resetto ad ogni riga
-            col = dgv.Columns.GetFirstColumn(DataGridViewElementStates.Visible)
-            Do
+            For Each col As DataGridViewColumn In vColonne
                 Dim objValue As Object = row.Cells(col.Index).Value
                 If objValue IsNot Nothing Then
                     stRow &= objValue.ToString
                 End If
                 stRow &= vbTab
-                col = dgv.Columns.GetNextColumn(col, DataGridViewElementStates.Visible, DataGridViewElementStates.None)
-            Loop While col IsNot Nothing
+            Next
             ' Drops the tab left after the last cell.
             stRow = stRow.Substring(0, stRow.Length - 1)
             ' metto il C/R 

@@ -215,7 +215,7 @@ Public Class frmImpComm
                     sSQL = "DELETE FROM LAVORAZIONI_COMMESSE "
                     sSQL = sSQL & " WHERE ANNO = " & Str(CInt(m_ANNO))
                     sSQL = sSQL & " AND   NRO_REG = " & Str(m_NRO_REG)
-                    sSQL = sSQL & " AND   DATA_LAV = #" & m_DATA_LAV & "#"
+                    sSQL = sSQL & " AND   DATA_LAV = #" & Format(CDate(m_DATA_LAV), "MM/dd/yyyy") & "#"
                     sSQL = sSQL & " AND   DIPENDENTE = " & T2DB(m_DIPENDENTE)
                     DbAgg(sSQL, 5)
                 Else
@@ -225,9 +225,9 @@ Public Class frmImpComm
                     sSQL = sSQL & " SET DATA_IMPORT = " & T2DB(sData_Import)
                     sSQL = sSQL & " WHERE ANNO = " & Str(CInt(m_ANNO))
                     sSQL = sSQL & " AND   NRO_REG = " & Str(m_NRO_REG)
-                    sSQL = sSQL & " AND   DATA_LAV = #" & m_DATA_LAV & "#"
+                    sSQL = sSQL & " AND   DATA_LAV = #" & Format(CDate(m_DATA_LAV), "MM/dd/yyyy") & "#"
                     sSQL = sSQL & " AND   DIPENDENTE = " & T2DB(m_DIPENDENTE)
-                    DbAgg(sSQL, 2)
+                    DbAgg(sSQL, 5)
                 End If
 
 

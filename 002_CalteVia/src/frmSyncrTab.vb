@@ -132,12 +132,12 @@ Public Class frmSyncrTab
 
         'Leggo eventuali tabelle personalizzate
         ReDim vsNomeTab(-1)
-        ' At most ten names are read, from TAB01 to TAB10. Reading stops at the first empty slot.
+        ' At most ten names are read, from TAB01 to TAB10; empty slots (left by a removal) are skipped.
         For i = 1 To 10
             sTAB = "TAB" & Format(i, "00")
             sDest = LeggiParametro("COPIADB", sTAB)
             If Trim(sDest) = "" Then
-                Exit For
+                Continue For
             Else
                 ReDim Preserve vsNomeTab(UBound(vsNomeTab) + 1)
                 vsNomeTab(UBound(vsNomeTab)) = sDest

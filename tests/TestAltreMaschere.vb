@@ -1,0 +1,129 @@
+' Le altre maschere, ognuna con il suo codice su un database fatto dallo schema: ore delle commesse,
+' copia tabelle, consegnato/fatturato, note di credito, analisi del venduto, anni delle fatture,
+' lista clienti.
+<TestFixture>
+Public Class TestAltreMaschere
+    Private oAmb As AmbienteProva
+
+    <OneTimeSetUp>
+    Public Sub Prepara()
+        oAmb = New AmbienteProva()
+        Dim d = Function(s As String) Globale.DtoN(s).ToString()
+        oAmb.Esegui(2, "INSERT INTO ANAG_CLI (CLIENTE, RAG_SOC1, PART_IVA, OBSOLETO) VALUES (30, ""ROSSI SRL"", ""03000000000"", 0)",
+                       "INSERT INTO ANAG_CLI (CLIENTE, RAG_SOC1, PART_IVA, OBSOLETO) VALUES (31, ""BIANCHI SPA"", ""03100000000"", 0)",
+                       "INSERT INTO ARTICOLI (MARCA, ARTICOLO, MAGAZZINO, DESC_ART, ULT_COSTOA) VALUES (""ABC"", ""A"", ""00"", ""Art A"", 2)",
+                       "INSERT INTO ARTICOLI (MARCA, ARTICOLO, MAGAZZINO, DESC_ART, ULT_COSTOA) VALUES (""ABC"", ""B"", ""00"", ""Art B"", 3)",
+                       "INSERT INTO ARTICOLI (MARCA, ARTICOLO, MAGAZZINO, DESC_ART, ULT_COSTOA) VALUES (""ABC"", ""C"", ""00"", ""Art C"", 1)",
+                       "INSERT INTO BOLLET (ANNO, NRO_REG, CLIENTE, DATA_REG) VALUES (""2026"", 1, 30, " & d("01/11/2026") & ")",
+                       "INSERT INTO BOLLED (ANNO, NRO_REG, IDRIGA, MAGAZ, MARCA, ARTICOLO, UN_MIS, QTA, QTA_VEND) VALUES (""2026"", 1, 1, ""00"", ""ABC"", ""A"", ""NR"", 10, 10)",
+                       "INSERT INTO BOLLED (ANNO, NRO_REG, IDRIGA, MAGAZ, MARCA, ARTICOLO, UN_MIS, QTA, QTA_VEND) VALUES (""2026"", 1, 2, ""00"", ""ABC"", ""B"", ""NR"", 5, 0)",
+                       "INSERT INTO BOLLED (ANNO, NRO_REG, IDRIGA, MAGAZ, MARCA, ARTICOLO, UN_MIS, QTA, QTA_VEND) VALUES (""2026"", 1, 3, ""00"", ""ABC"", ""C"", ""NR"", 4, 0)",
+                       "INSERT INTO FVENDT (ANNO, NRO_INT, NRO_REG, MOVIMENTO, CLIENTE, NRO_DOC, DATA_REG, DATA_DOC) VALUES (""2026"", 1, 1, ""VF01"", 30, ""F1"", " & d("10/11/2026") & ", " & d("10/11/2026") & ")",
+                       "INSERT INTO FVENDD (ANNO, NRO_INT, RIGA, MAGAZ, MARCA, ARTICOLO, QTA) VALUES (""2026"", 1, 1, ""00"", ""ABC"", ""A"", 6)",
+                       "INSERT INTO FVENDT (ANNO, NRO_INT, NRO_REG, MOVIMENTO, CLIENTE, NRO_DOC, DATA_REG, DATA_DOC) VALUES (""2026"", 2, 2, ""VT01"", 30, ""N1"", " & d("20/11/2026") & ", " & d("20/11/2026") & ")",
+                       "INSERT INTO FVENDD (ANNO, NRO_INT, RIGA, MAGAZ, MARCA, ARTICOLO, QTA) VALUES (""2026"", 2, 1, ""00"", ""ABC"", ""A"", 2)",
+                       "INSERT INTO FVENDT (ANNO, NRO_INT, NRO_REG, MOVIMENTO, CLIENTE, NRO_DOC, DATA_REG, DATA_DOC) VALUES (""2025"", 3, 1, ""VF01"", 31, ""F9"", " & d("10/10/2025") & ", " & d("10/10/2025") & ")",
+                       "INSERT INTO FVENDD (ANNO, NRO_INT, RIGA, MAGAZ, MARCA, ARTICOLO, QTA) VALUES (""2025"", 3, 1, ""00"", ""ABC"", ""B"", 1)",
+                       "INSERT INTO ANAG_DIP (MATRICOLA, NOME, UNITA_MIS) VALUES (""D01"", ""MARIO"", ""HH"")")
+        oAmb.Esegui(5, "INSERT INTO LAVORAZIONI_COMMESSE (ANNO, NRO_REG, DIPENDENTE, TIPO_LAV, DATA_LAV, ORE_TOT) VALUES (2026, 12, ""D01"", ""T1"", " & d("05/03/2026") & ", 8)")
+    End Sub
+
+    Private Shared Function Valori(ByVal dt As DataTable, ByVal sColonna As String) As String()
+        Return dt.AsEnumerable().Select(Function(r) r(sColonna).ToString()).ToArray()
+    End Function
+
+    <Test>
+    Public Sub LeOreImportateSegnanoLaRigaDiOrigine()
+        Using oRisposte As New RispostaMessaggi, f As New CalteVia.frmImpComm
+            f.Show()
+            f.cmdSel.PerformClick()
+            f.c_Import.PerformClick()
+            Globale.CreaRsAdo("SELECT QTA, DATA_LAV, DESCRI FROM COMMESSED WHERE NRO_REG = 12", 2)
+            Assert.AreEqual(New Date(2026, 3, 5), Globale.dtAdo.Rows(0)("DATA_LAV"))
+            Assert.AreEqual("MARIO", Globale.dtAdo.Rows(0)("DESCRI"))
+            Globale.CreaRsAdo("SELECT DATA_IMPORT FROM LAVORAZIONI_COMMESSE WHERE NRO_REG = 12", 5)
+            Assert.AreEqual(Date.Today, Globale.dtAdo.Rows(0)("DATA_IMPORT"))
+            ' dopo l'importazione la riga non si propone più
+            Assert.AreEqual({""}, Valori(CType(f.dgImp.DataSource, DataTable), "Anno"))
+        End Using
+    End Sub
+
+    <Test>
+    Public Sub CopiaLeTabelleAncheDopoUnPostoVuoto()
+        AmbienteProva.CreaDatabase("CONTAB01", oAmb.Cartella & "/COPIA.MDB")
+        Globale.ScriviParametro("COPIADB", "PATH_DB_DEST", oAmb.Cartella & "\")
+        Globale.ScriviParametro("COPIADB", "NOME_DB_DEST", "COPIA.MDB")
+        Globale.ScriviParametro("COPIADB", "TAB01", "ANAG_CLI")
+        Globale.ScriviParametro("COPIADB", "TAB02", "")
+        Globale.ScriviParametro("COPIADB", "TAB03", "ARTICOLI")
+        Globale.sGblCommarea = "AUTOMATICO"
+        Using f As New CalteVia.frmSyncrTab
+            f.Show()
+        End Using
+        Globale.sGblCommarea = ""
+        Assert.AreEqual("2", AmbienteProva.Sqlite3(oAmb.Cartella & "/COPIA.MDB", "SELECT COUNT(*) FROM ANAG_CLI"))
+        Assert.AreEqual("3", AmbienteProva.Sqlite3(oAmb.Cartella & "/COPIA.MDB", "SELECT COUNT(*) FROM ARTICOLI"))
+    End Sub
+
+    <Test>
+    Public Sub ConsegnatoMenoFatturatoEResiduiNonFatturati()
+        Using oRisposte As New RispostaMessaggi, f As New CalteVia.FrmVerificaConsegnato
+            f.Show()
+            f.cmbCliente.SelectedIndex = f.cmbCliente.Items.IndexOf("ROSSI SRL")
+            f.cmdRicalcola.PerformClick()
+            Dim dt As DataTable = CType(f.dgVen.DataSource, DataTable)
+            Assert.AreEqual({"A", "B", "C"}, Valori(dt, "ARTICOLO"))
+            Assert.AreEqual({"4", "0", "0"}, Valori(dt, "QtaFatt"))
+            Assert.AreEqual({"6", "5", "4"}, Valori(dt, "QtaRes"))
+            Assert.AreEqual("31,00", f.txtTotValore.Text)
+        End Using
+    End Sub
+
+    <Test>
+    Public Sub LaNotaDiCreditoTogliePezziDalVenduto()
+        Using oRisposte As New RispostaMessaggi, f As New CalteVia.frmVerifNAzoo
+            f.Show()
+            f.txtAnno.Text = "2026"
+            f.txtNum.Text = "2"
+            f.cmdVerif.PerformClick()
+        End Using
+        Globale.CreaRsAdo("SELECT QTA_VEND FROM BOLLED WHERE ARTICOLO = ""A""", 2)
+        Assert.AreEqual(8D, Globale.dtAdo.Rows(0)("QTA_VEND"))
+    End Sub
+
+    <Test>
+    Public Sub AnalisiDelVendutoDiUnCliente()
+        Using f As New CalteVia.FrmAnalisiVenduto
+            f.Show()
+            f.cmbCliente.SelectedIndex = f.cmbCliente.Items.IndexOf("ROSSI SRL")
+            f.Button1.PerformClick()
+            Dim dt As DataTable = CType(f.GrVend.DataSource, DataTable)
+            Assert.AreEqual({"30", "30"}, Valori(dt, "CodCli"))
+            Assert.AreEqual({"ROSSI SRL|2026|F1|10/11/2026|ABC|A|Art A", "ROSSI SRL|2026|N1|20/11/2026|ABC|A|Art A"},
+                            dt.AsEnumerable().Select(Function(r) String.Join("|", r("Cliente"), r("Anno"), r("N.Doc"), CDate(r("Dt.Doc")).ToString("dd/MM/yyyy"), r("Marca"), r("Articolo"), r("Descrizione"))).OrderBy(Function(s) s).ToArray())
+        End Using
+    End Sub
+
+    <Test>
+    Public Sub AnniEFattureDellAnno()
+        Using f As New CalteVia.FrmConservazione
+            f.Show()
+            Assert.AreEqual({"2025", "2026"}, f.cmbAnno.Items.Cast(Of Object).Select(Function(o) o.ToString()).ToArray())
+            f.cmbAnno.SelectedItem = "2026"
+            Assert.AreEqual({"F1", "N1"}, Valori(CType(f.DataGridView1.DataSource, DataTable), "NRO_DOC"))
+        End Using
+    End Sub
+
+    <Test>
+    Public Sub LaListaClientiFiltraEScegli()
+        Using f As New valvaNor.frmListClienti With {.sRagSocPass = ""}
+            f.Show()
+            Assert.AreEqual(2, f.DgClienti.Rows.Count)
+            f.txtCerca.Text = "ross"
+            Assert.AreEqual(1, f.DgClienti.Rows.Count)
+            f.DgClienti.Rows(0).Selected = True
+            f.cmdOK.PerformClick()
+            Assert.AreEqual(30, Globale.gblClienteSel.Cliente)
+        End Using
+    End Sub
+End Class
