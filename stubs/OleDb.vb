@@ -98,7 +98,7 @@ Namespace Global.System.Data.OleDb
             Using c As New SqliteCommand("PRAGMA table_info(""" & sTabella & """)", Sqlite)
                 Using r = c.ExecuteReader()
                     While r.Read()
-                        vColonne.Add(New DataColumn(r.GetString(1), TipoDichiarato(r.GetString(2))))
+                        vColonne.Add(New DataColumn(r.GetString(1), If(TipoDichiarato(r.GetString(2)), GetType(String))))
                     End While
                 End Using
             End Using
