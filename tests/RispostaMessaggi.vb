@@ -1,7 +1,7 @@
 Imports System.Reflection
 
 ' Risponde da sola alle finestre di messaggio (MsgBox) che il codice del programma apre durante una
-' prova: Sì, oppure OK; ne tiene il testo.
+' prova: Sì, oppure OK; ne tiene il testo. Alla scelta della cartella risponde OK.
 Public Class RispostaMessaggi
     Implements IDisposable
 
@@ -18,6 +18,9 @@ Public Class RispostaMessaggi
                 Testi.Add(CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)))
                 Dim nPulsanti As MessageBoxButtons = CType(f.GetType().GetField("msgbox_buttons", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f), MessageBoxButtons)
                 f.DialogResult = If(nPulsanti = MessageBoxButtons.YesNo Or nPulsanti = MessageBoxButtons.YesNoCancel, DialogResult.Yes, DialogResult.OK)
+            ElseIf f.GetType().Name = "DialogForm" AndAlso f.Visible Then
+                ' finestra di scelta della cartella: OK sulla cartella proposta
+                f.Controls.OfType(Of Button)().First(Function(b) b.Text = "OK").PerformClick()
             End If
         Next
     End Sub

@@ -11,7 +11,7 @@ Public Class TestAltreMaschere
         Dim d = Function(s As String) Globale.DtoN(s).ToString()
         oAmb.Esegui(2, "INSERT INTO ANAG_CLI (CLIENTE, RAG_SOC1, PART_IVA, OBSOLETO) VALUES (30, ""ROSSI SRL"", ""03000000000"", 0)",
                        "INSERT INTO ANAG_CLI (CLIENTE, RAG_SOC1, PART_IVA, OBSOLETO) VALUES (31, ""BIANCHI SPA"", ""03100000000"", 0)",
-                       "INSERT INTO ARTICOLI (MARCA, ARTICOLO, MAGAZZINO, DESC_ART, ULT_COSTOA) VALUES (""ABC"", ""A"", ""00"", ""Art A"", 2)",
+                       "INSERT INTO ARTICOLI (MARCA, ARTICOLO, MAGAZZINO, DESC_ART, ULT_COSTOA, DATA_COD, FITOFARM) VALUES (""ABC"", ""A"", ""00"", ""Art A"", 2, " & d("02/01/2026") & ", -1)",
                        "INSERT INTO ARTICOLI (MARCA, ARTICOLO, MAGAZZINO, DESC_ART, ULT_COSTOA) VALUES (""ABC"", ""B"", ""00"", ""Art B"", 3)",
                        "INSERT INTO ARTICOLI (MARCA, ARTICOLO, MAGAZZINO, DESC_ART, ULT_COSTOA) VALUES (""ABC"", ""C"", ""00"", ""Art C"", 1)",
                        "INSERT INTO BOLLET (ANNO, NRO_REG, CLIENTE, DATA_REG) VALUES (""2026"", 1, 30, " & d("01/11/2026") & ")",
@@ -25,7 +25,8 @@ Public Class TestAltreMaschere
                        "INSERT INTO FVENDT (ANNO, NRO_INT, NRO_REG, MOVIMENTO, CLIENTE, NRO_DOC, DATA_REG, DATA_DOC) VALUES (""2025"", 3, 1, ""VF01"", 31, ""F9"", " & d("10/10/2025") & ", " & d("10/10/2025") & ")",
                        "INSERT INTO FVENDD (ANNO, NRO_INT, RIGA, MAGAZ, MARCA, ARTICOLO, QTA) VALUES (""2025"", 3, 1, ""00"", ""ABC"", ""B"", 1)",
                        "INSERT INTO ANAG_DIP (MATRICOLA, NOME, UNITA_MIS) VALUES (""D01"", ""MARIO"", ""HH"")")
-        oAmb.Esegui(5, "INSERT INTO LAVORAZIONI_COMMESSE (ANNO, NRO_REG, DIPENDENTE, TIPO_LAV, DATA_LAV, ORE_TOT) VALUES (2026, 12, ""D01"", ""T1"", " & d("05/03/2026") & ", 8)")
+        oAmb.Esegui(5, "INSERT INTO LAVORAZIONI_COMMESSE (ANNO, NRO_REG, DIPENDENTE, TIPO_LAV, DATA_LAV, ORE_TOT) VALUES (2026, 12, ""D01"", ""T1"", " & d("05/03/2026") & ", 8)",
+                       "INSERT INTO LAVORAZIONI_COMMESSE (ANNO, NRO_REG, DIPENDENTE, TIPO_LAV, DATA_LAV, ORE_TOT) VALUES (2026, 13, ""D01"", ""T1"", " & d("06/03/2026") & ", 4)")
     End Sub
 
     Private Shared Function Valori(ByVal dt As DataTable, ByVal sColonna As String) As String()
@@ -36,15 +37,15 @@ Public Class TestAltreMaschere
     Public Sub LeOreImportateSegnanoLaRigaDiOrigine()
         Using oRisposte As New RispostaMessaggi, f As New CalteVia.frmImpComm
             f.Show()
-            f.cmdSel.PerformClick()
+            f.dgImp.Rows(0).Cells("Sel").Value = True
             f.c_Import.PerformClick()
             Globale.CreaRsAdo("SELECT QTA, DATA_LAV, DESCRI FROM COMMESSED WHERE NRO_REG = 12", 2)
             Assert.AreEqual(New Date(2026, 3, 5), Globale.dtAdo.Rows(0)("DATA_LAV"))
             Assert.AreEqual("MARIO", Globale.dtAdo.Rows(0)("DESCRI"))
             Globale.CreaRsAdo("SELECT DATA_IMPORT FROM LAVORAZIONI_COMMESSE WHERE NRO_REG = 12", 5)
             Assert.AreEqual(Date.Today, Globale.dtAdo.Rows(0)("DATA_IMPORT"))
-            ' dopo l'importazione la riga non si propone più
-            Assert.AreEqual({""}, Valori(CType(f.dgImp.DataSource, DataTable), "Anno"))
+            ' dopo l'importazione la griglia propone solo la riga ancora da importare
+            Assert.AreEqual({"13"}, f.dgImp.Rows.Cast(Of DataGridViewRow).Where(Function(r) Not r.IsNewRow).Select(Function(r) r.Cells("Commessa").Value.ToString()).ToArray())
         End Using
     End Sub
 
@@ -62,7 +63,9 @@ Public Class TestAltreMaschere
         End Using
         Globale.sGblCommarea = ""
         Assert.AreEqual("2", AmbienteProva.Sqlite3(oAmb.Cartella & "/COPIA.MDB", "SELECT COUNT(*) FROM ANAG_CLI"))
-        Assert.AreEqual("3", AmbienteProva.Sqlite3(oAmb.Cartella & "/COPIA.MDB", "SELECT COUNT(*) FROM ARTICOLI"))
+        ' le righe arrivano con i valori come sono, date e Sì/No compresi
+        Const sArticoli As String = "SELECT ARTICOLO, DATA_COD, FITOFARM FROM ARTICOLI ORDER BY ARTICOLO"
+        Assert.AreEqual(AmbienteProva.Sqlite3(oAmb.CartellaDati & "CONTAB01.MDB", sArticoli), AmbienteProva.Sqlite3(oAmb.Cartella & "/COPIA.MDB", sArticoli))
     End Sub
 
     <Test>
@@ -76,6 +79,10 @@ Public Class TestAltreMaschere
             Assert.AreEqual({"4", "0", "0"}, Valori(dt, "QtaFatt"))
             Assert.AreEqual({"6", "5", "4"}, Valori(dt, "QtaRes"))
             Assert.AreEqual("31,00", f.txtTotValore.Text)
+            ' al giorno prima della fattura non risulta nulla di fatturato
+            f.txtDataA.Value = New Date(2026, 11, 5)
+            f.cmdRicalcola.PerformClick()
+            Assert.AreEqual({"0", "0", "0"}, Valori(CType(f.dgVen.DataSource, DataTable), "QtaFatt"))
         End Using
     End Sub
 

@@ -21,7 +21,7 @@ Public Class TestB2B
     <Test>
     Public Sub EsportaIlDdtNellaCartellaDelCliente()
         oAmb.Esegui(2, "INSERT INTO ANAG_CLI (CLIENTE, RAG_SOC1, PART_IVA, OBSOLETO) VALUES (20, ""CLIENTE B"", ""12300000000"", 0)",
-                       "INSERT INTO BOLLET (ANNO, NRO_REG, CLIENTE, NRO_DOC) VALUES (""2026"", 3, 20, ""3"")",
+                       "INSERT INTO BOLLET (ANNO, NRO_REG, CLIENTE, NRO_DOC, DATA_REG) VALUES (""2026"", 3, 20, ""3"", " & Globale.DtoN("10/11/2026") & ")",
                        "INSERT INTO BOLLED (ANNO, NRO_REG, NRIGA, MARCA, ARTICOLO, QTA, PREZZO, NDEC) VALUES (""2026"", 3, 1, ""ABC"", ""TUBO1"", 3, 4.5, ""2"")",
                        "INSERT INTO BOLLED (ANNO, NRO_REG, NRIGA, MARCA, ARTICOLO, QTA, PREZZO, NDEC) VALUES (""2026"", 3, 2, ""ABC"", ""RAC1"", 2, 1.25, ""2"")")
         Using oRisposte As New RispostaMessaggi, f As New CalteVia.frmExpDDT
@@ -41,6 +41,21 @@ Public Class TestB2B
             f.rbDDTTutti.Checked = True
             f.cmdCerca.PerformClick()
             Assert.AreEqual(0, f.lstDDT.Items(0).ImageIndex)
+            ' importato dal cliente (il suo frmImpDDT lo sposta in ELAB/) risulta verde
+            Dim sCliente As String = Path.Combine(oFtp.Cartella, "B2B", "12300000000")
+            Directory.CreateDirectory(Path.Combine(sCliente, "ELAB"))
+            File.Move(Path.Combine(sCliente, "DTV&2026&3&01234567890&0.xml"), Path.Combine(sCliente, "ELAB", "DTV&2026&3&01234567890&0.xml"))
+            f.cmdCerca.PerformClick()
+            Assert.AreEqual(1, f.lstDDT.Items(0).ImageIndex)
+
+            ' il mese scelto limita la ricerca alle date di registrazione di quel mese
+            f.txtAnno.Text = "2026"
+            f.cmbMese.SelectedItem = "Ottobre"
+            f.cmdCerca.PerformClick()
+            Assert.AreEqual(0, f.lstDDT.Items.Count)
+            f.cmbMese.SelectedItem = "Novembre"
+            f.cmdCerca.PerformClick()
+            Assert.AreEqual(1, f.lstDDT.Items.Count)
         End Using
     End Sub
 

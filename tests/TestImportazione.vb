@@ -148,9 +148,24 @@ Public Class TestImportazione
     End Sub
 
     <Test>
+    Public Sub LaCartellaSceltaVieneLettaEdElencata()
+        Dim sCartella As String = NuovaCartella()
+        File.WriteAllText(Path.Combine(sCartella, "bolla.pdf"), "")
+        Using oRisposte As New RispostaMessaggi, f As New CalteVia.FrmImport
+            f.Show()
+            f.TxtPathLocale.Text = sCartella
+            GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f.PictureBox4, {EventArgs.Empty})
+            Dim dt As DataTable = CType(f.dgDoc.DataSource, DataTable)
+            Assert.AreEqual({sCartella}, dt.AsEnumerable().Select(Function(r) r("PathFile").ToString()).ToArray())
+        End Using
+    End Sub
+
+    <Test>
     Public Sub VerificaXmlProteggeLaEcommercialeUnaVolta()
         Using f As New CalteVia.FrmImport
             Assert.AreEqual("A &amp; B &amp; C <x> ""y""", f.VerificaXml("A & B &amp; C <x> ""y""" & ChrW(1)))
+            ' un elemento vuoto (DESC di una riga senza descrizione) resta testo vuoto
+            Assert.AreEqual("", CalteVia.CalteViaGlobal.xmlT2T(""))
         End Using
     End Sub
 End Class

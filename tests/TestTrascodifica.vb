@@ -36,6 +36,14 @@ Public Class TestTrascodifica
     Public Sub IlPdfTornaComeXmlDtvEVaInOrig()
         File.WriteAllBytes(Path.Combine(sCartella, "bolla.pdf"),
                            CreaPdf({"ARGO FORNITURE SRL", "DDT N. 55", "Data 15/12/2026", "ART008 Staffa zincata 4 2,50", "ART009 Vite & dado 10 0,20"}))
+        ' con la password rifiutata dal servizio la funzione dà False e il PDF resta dov'è
+        Globale.WriMyIni("TRASCODIFICA", "PASSWORD", "sbagliata")
+        Using oRisposte As New RispostaMessaggi, f As New CalteVia.FrmImport
+            f.Show()
+            Assert.IsFalse(f.fChiamaTrascodificaPDF(sCartella, "bolla.pdf", "08888888888", "ARGO", "01234"))
+        End Using
+        Globale.WriMyIni("TRASCODIFICA", "PASSWORD", "segreta")
+        Assert.IsTrue(File.Exists(Path.Combine(sCartella, "bolla.pdf")))
         Using f As New CalteVia.FrmImport
             f.Show()
             Assert.IsTrue(f.fChiamaTrascodificaPDF(sCartella, "bolla.pdf", "08888888888", "ARGO", "01234"))

@@ -3,8 +3,9 @@ Module CalteViaGlobal
     Public vgblHashForm() As Integer
     Public Function xmlT2T(ByVal spTesto As String) As String
         ' XmlDocument has already decoded entities in InnerText, so this removes one more layer:
-        ' file text "&amp;amp;" reads as "&amp;" and becomes "&".
-        xmlT2T = Replace(spTesto, "&amp;", "&")
+        ' file text "&amp;amp;" reads as "&amp;" and becomes "&". An empty text stays "" (the VB
+        ' Replace would give Nothing, which a DataRow stores as DBNull).
+        xmlT2T = spTesto.Replace("&amp;", "&")
     End Function
 
     ' parametri FTP della sezione CONNESSIONE dell'ini (frmImpDDT e FrmImport)

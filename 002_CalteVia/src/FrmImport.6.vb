@@ -452,12 +452,16 @@ Partial Public Class FrmImport
         Me.Close()
     End Sub
 
-    ' scelta della cartella locale; mentre la finestra è aperta Activated non aggiorna l'elenco
+    ' scelta della cartella locale, poi letta ed elencata; mentre la finestra è aperta Activated
+    ' non aggiorna l'elenco
     Private Sub PictureBox4_Click(sender As Object, e As EventArgs) Handles PictureBox4.Click
         Dim oScelta As New FolderBrowserDialog
         oScelta.SelectedPath = TxtPathLocale.Text
         bSalta = True
-        If oScelta.ShowDialog(Me) = DialogResult.OK Then TxtPathLocale.Text = oScelta.SelectedPath
+        If oScelta.ShowDialog(Me) = DialogResult.OK Then
+            TxtPathLocale.Text = oScelta.SelectedPath
+            cmdApriFolder_Click(sender, e)
+        End If
         bSalta = False
     End Sub
 

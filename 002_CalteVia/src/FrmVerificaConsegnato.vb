@@ -17,7 +17,7 @@ Public Class FrmVerificaConsegnato
         'imposto date
         Me.txtDataDa.Format = DateTimePickerFormat.Custom
         Me.txtDataDa.CustomFormat = " "
-        Me.txtDataA.Format = DateTimePickerFormat.Custom
+        Me.txtDataA.Format = DateTimePickerFormat.Short
         Me.txtDataA.Value = Now
 
     End Sub

@@ -484,6 +484,9 @@ Public Class frmExpDDT
 
     ' Seleziono le dtae in base al mese scelto
     Private Sub cmbMese_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cmbMese.SelectedIndexChanged
+        ' Mono legge il testo con il formato in uso: col formato vuoto " " darebbe eccezione
+        txtDataDa.Format = DateTimePickerFormat.Short
+        txtDataA.Format = DateTimePickerFormat.Short
         If cmbMese.SelectedItem = "Gennaio" Then
             ' The strings are day-first. Trim removes the leading space that Str adds to the year
             ' on load.
@@ -674,10 +677,10 @@ Public Class frmExpDDT
 
             If vsDataEspDDT(iCount) <> "" Then
 
-                ' Only notes already sent are checked. A file under ELAB/<year>/ shows green
-                ' (image 1), one still in the customer folder shows image 0, and one in neither
-                ' place shows red (image 2).
-                sFileToCheck = sPathB2B & vsPathClienti(iCount) & "/ELAB/" & vsAnnoDDT(iCount) & "/" & vsFileCeck(iCount)
+                ' Only notes already sent are checked. A file under ELAB/, where the customer's
+                ' import moves it, shows green (image 1), one still in the customer folder shows
+                ' image 0, and one in neither place shows red (image 2).
+                sFileToCheck = sPathB2B & vsPathClienti(iCount) & "/ELAB/" & vsFileCeck(iCount)
                 If oFtp.FtpFileExists(sFileToCheck) Then
                     lst_item.ImageIndex = 1
                     lst_item.ForeColor = System.Drawing.Color.DarkGreen

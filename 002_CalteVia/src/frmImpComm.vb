@@ -30,7 +30,9 @@ Public Class frmImpComm
         Dim m_TIPO_LAV_DESCR As String
 
 
-        ' Columns are dropped too, so repeated refreshes don't add the same columns again.
+        ' Columns are dropped too, so repeated refreshes don't add the same columns again. The grid
+        ' is unbound first: Mono's DataGridView would otherwise show one row too few.
+        dgImp.DataSource = Nothing
         dtImp.Rows.Clear()
         dtImp.Columns.Clear()
         dtImp.Columns.Add("Sel", Type.GetType("System.Boolean"))

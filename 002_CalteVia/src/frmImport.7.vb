@@ -490,7 +490,7 @@ Partial Public Class FrmImport
 
             ' The token is kept in a form field and reused for every later upload from this form.
             dResp = fChiamaAPI(sAPIurlServizio & "/" & sAPImetodoAutenticazione, "", jData)
-            sToken = dResp.SelectToken("data").SelectToken("token")
+            sToken = CStr(dResp.SelectToken("data.token"))
         End If
 
         ScriviLOG("Gestione del file: " & spFileOut, "4")
@@ -518,7 +518,8 @@ Partial Public Class FrmImport
                 dResp = fChiamaAPI(sAPIurlServizio & "/" & sAPImetodoUpload, sToken, jData)
 
                 string_base64 = CStr(dResp.SelectToken("fileContent"))
-                sResp = CStr(dResp.SelectToken("fileName"))
+                ' con la risposta vuota di una chiamata fallita il nome resta "", non Nothing
+                sResp = If(CStr(dResp.SelectToken("fileName")), "")
 
 
                 ReDim sSplitterNomeFile(-1)
