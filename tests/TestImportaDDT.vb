@@ -29,6 +29,10 @@ Public Class TestImportaDDT
             RispostaMessaggi.AttivaMaschera(f)
             Assert.AreEqual(3, f.dgDDT.Rows.Count)
             Assert.AreEqual("Inserisci", f.dgDDT.Rows(0).Cells("Azione").Value)
+            ' per un articolo da inserire la descrizione si può scrivere
+            f.dgDDT.CurrentCell = f.dgDDT.Rows(0).Cells("DescArtART")
+            Assert.IsTrue(f.dgDDT.BeginEdit(True))
+            f.dgDDT.EndEdit()
             f.dgDDT.Rows(1).Cells("Azione").Value = "Scarta"
             Assert.AreEqual("X77", f.dgDDT.Rows(2).Cells("ArticoloART").Value)
             f.c_Import.PerformClick()

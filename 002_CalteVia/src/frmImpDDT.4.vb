@@ -268,8 +268,8 @@ Partial Public Class frmImpDDT
 
         dgDDT.Columns.Item("CodBarreART").ReadOnly = True
         dgDDT.Columns.Item("CodBarreMETEL").ReadOnly = True
-        dgDDT.Columns.Item("DescArtART").ReadOnly = True
-        dgDDT.Columns.Item("DescMarcaART").ReadOnly = True
+        ' DescArtART e DescMarcaART si bloccano riga per riga (sotto): Mono non lascia modificare
+        ' una cella di una colonna ReadOnly anche se la cella non lo è
         dgDDT.Columns.Item("PrezzoART").ReadOnly = True
         dgDDT.Columns.Item("PrezzoMETEL").ReadOnly = True
         dgDDT.Columns.Item("NumListMETEL").ReadOnly = True
@@ -1330,7 +1330,9 @@ Partial Public Class frmImpDDT
                     dgDDT.Rows().Item(r).Cells("DescArtART").Style.BackColor = Color.White
                 Else
                     dgDDT.Rows().Item(r).Cells("MarcaART").ReadOnly = True
+                    dgDDT.Rows().Item(r).Cells("DescMarcaART").ReadOnly = True
                     dgDDT.Rows().Item(r).Cells("ArticoloART").ReadOnly = True
+                    dgDDT.Rows().Item(r).Cells("DescArtART").ReadOnly = True
                     dgDDT.Rows().Item(r).Cells("MarcaART").Style.BackColor = Color.LightGray
                     dgDDT.Rows().Item(r).Cells("DescMarcaART").Style.BackColor = Color.LightGray
                     dgDDT.Rows().Item(r).Cells("ArticoloART").Style.BackColor = Color.LightGray
