@@ -238,14 +238,10 @@ Namespace Global.System.Data.OleDb
                 Esegui(Function() New SqliteCommand(sCrea, Connection.Sqlite).ExecuteNonQuery())
                 Connection.SchemaCambiato()
                 Dim n As Integer = 0
-                ' ogni colonna letta come +colonna, senza tipo dichiarato: i valori arrivano come
-                ' sono salvati (date come numeri, Sì/No -1), senza le conversioni del lettore
-                Dim vColonne As New List(Of String)
-                Using cNomi As New SqliteCommand("PRAGMA table_info(""" & sOrig & """)", oOrig), rNomi = cNomi.ExecuteReader()
-                    While rNomi.Read()
-                        vColonne.Add("+""" & rNomi.GetString(1) & """")
-                    End While
-                End Using
+                ' ogni colonna (la tabella appena creata ha quelle dell'origine) letta come +colonna,
+                ' senza tipo dichiarato: i valori arrivano come sono salvati (date come numeri,
+                ' Sì/No -1), senza le conversioni del lettore
+                Dim vColonne = Connection.ColonneTabella(sDest).Select(Function(oCol) "+""" & oCol.ColumnName & """")
                 Using cLeggi As New SqliteCommand("SELECT " & String.Join(", ", vColonne) & " FROM """ & sOrig & """", oOrig)
                     Using r = cLeggi.ExecuteReader()
                         Dim sIns As String = "INSERT INTO """ & sDest & """ VALUES (" & String.Join(", ", Enumerable.Repeat("?", r.FieldCount)) & ")"
