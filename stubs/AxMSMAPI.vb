@@ -7,12 +7,24 @@ Imports System.ComponentModel
 
 Namespace Global.AxMSMAPI
 
-    Public Class AxMAPISession
+    ' ciò che il designer chiama su entrambi i controlli: OcxState e BeginInit/EndInit
+    Public MustInherit Class ControlloMapi
         Inherits Control
         Implements ISupportInitialize
 
-        Private Shared nUltimaSessione As Integer
         Public Property OcxState As AxHost.State
+
+        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
+        End Sub
+
+        Public Sub EndInit() Implements ISupportInitialize.EndInit
+        End Sub
+    End Class
+
+    Public Class AxMAPISession
+        Inherits ControlloMapi
+
+        Private Shared nUltimaSessione As Integer
         Public Property DownLoadMail As Boolean
         Public Property LogonUI As Boolean
         Public Property NewSession As Boolean
@@ -26,19 +38,11 @@ Namespace Global.AxMSMAPI
         Public Sub SignOff()
             SessionID = 0
         End Sub
-
-        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
-        End Sub
-
-        Public Sub EndInit() Implements ISupportInitialize.EndInit
-        End Sub
     End Class
 
     Public Class AxMAPIMessages
-        Inherits Control
-        Implements ISupportInitialize
+        Inherits ControlloMapi
 
-        Public Property OcxState As AxHost.State
         Public Property SessionID As Integer
         Public Property RecipAddress As String
         Public Property MsgSubject As String
@@ -66,12 +70,6 @@ Namespace Global.AxMSMAPI
                 sw.WriteLine()
                 sw.WriteLine(MsgNoteText)
             End Using
-        End Sub
-
-        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
-        End Sub
-
-        Public Sub EndInit() Implements ISupportInitialize.EndInit
         End Sub
     End Class
 End Namespace
