@@ -396,6 +396,8 @@ Namespace Global.System.Data.OleDb
 
     Public Class OleDbDataAdapter
         Public Property SelectCommand As OleDbCommand
+        ' impostato da un OleDbCommandBuilder: Update ricava l'INSERT dalla SELECT
+        Friend ConBuilder As Boolean
 
         Public Sub New()
         End Sub
@@ -438,6 +440,36 @@ Namespace Global.System.Data.OleDb
             If ds.HasChanges() Then Throw New InvalidOperationException("Update requires a valid InsertCommand, UpdateCommand or DeleteCommand.")
             Return 0
         End Function
+
+        ' le righe nuove della tabella vanno nella tabella della SELECT (INSERT del CommandBuilder),
+        ' colonne per nome, nella transazione della connessione
+        Public Function Update(ByVal dt As DataTable) As Integer
+            Dim vRighe As List(Of DataRow) = dt.Rows.Cast(Of DataRow)().Where(Function(r) r.RowState <> DataRowState.Unchanged).ToList()
+            If vRighe.Count = 0 Then Return 0
+            If Not ConBuilder OrElse vRighe.Any(Function(r) r.RowState <> DataRowState.Added) Then
+                Throw New InvalidOperationException("Update requires a valid InsertCommand, UpdateCommand or DeleteCommand.")
+            End If
+            Dim sTabella As String = Regex.Match(SelectCommand.CommandText, "\bFROM\s+(\w+)", RegexOptions.IgnoreCase).Groups(1).Value
+            Dim vColonne As List(Of String) = dt.Columns.Cast(Of DataColumn)().Select(Function(c) c.ColumnName).ToList()
+            Dim sIns As String = "INSERT INTO " & sTabella & " (" & String.Join(", ", vColonne) & ") VALUES (" & String.Join(", ", vColonne.Select(Function(c) "?")) & ")"
+            For Each oRiga As DataRow In vRighe
+                Using c As New OleDbCommand(sIns, SelectCommand.Connection)
+                    For Each sColonna As String In vColonne
+                        c.Parameters.AddWithValue("?", oRiga(sColonna))
+                    Next
+                    c.ExecuteNonQuery()
+                End Using
+                oRiga.AcceptChanges()
+            Next
+            Return vRighe.Count
+        End Function
+    End Class
+
+    ' OleDbCommandBuilder: con una SELECT di una sola tabella, l'adattatore salva le righe nuove
+    Public Class OleDbCommandBuilder
+        Public Sub New(ByVal oAdattatore As OleDbDataAdapter)
+            oAdattatore.ConBuilder = True
+        End Sub
     End Class
 
     ' traduzione dell'SQL di Jet in SQL di SQLite

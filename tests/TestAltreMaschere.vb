@@ -11,6 +11,9 @@ Public Class TestAltreMaschere
         Dim d = Function(s As String) Globale.DtoN(s).ToString()
         oAmb.Esegui(2, "INSERT INTO ANAG_CLI (CLIENTE, RAG_SOC1, PART_IVA, OBSOLETO) VALUES (30, ""ROSSI SRL"", ""03000000000"", 0)",
                        "INSERT INTO ANAG_CLI (CLIENTE, RAG_SOC1, PART_IVA, OBSOLETO) VALUES (31, ""BIANCHI SPA"", ""03100000000"", 0)",
+                       "INSERT INTO ANAG_CLI (CLIENTE, RAG_SOC1, PART_IVA, OBSOLETO) VALUES (32, ""VERDI 50% [SUD]"", ""03200000000"", 0)",
+                       "INSERT INTO TAB_MARCHE (CODICE, DESCRIZIONE, OBSOLETO) VALUES (""M10"", ""MARCA 10% [PRO]"", 0)",
+                       "INSERT INTO TAB_MARCHE (CODICE, DESCRIZIONE, OBSOLETO) VALUES (""M20"", ""ALTRA MARCA"", 0)",
                        "INSERT INTO ARTICOLI (MARCA, ARTICOLO, MAGAZZINO, DESC_ART, ULT_COSTOA, DATA_COD, FITOFARM) VALUES (""ABC"", ""A"", ""00"", ""Art A"", 2, " & d("02/01/2026") & ", -1)",
                        "INSERT INTO ARTICOLI (MARCA, ARTICOLO, MAGAZZINO, DESC_ART, ULT_COSTOA) VALUES (""ABC"", ""B"", ""00"", ""Art B"", 3)",
                        "INSERT INTO ARTICOLI (MARCA, ARTICOLO, MAGAZZINO, DESC_ART, ULT_COSTOA) VALUES (""ABC"", ""C"", ""00"", ""Art C"", 1)",
@@ -62,7 +65,7 @@ Public Class TestAltreMaschere
             f.Show()
         End Using
         Globale.sGblCommarea = ""
-        Assert.AreEqual("2", AmbienteProva.Sqlite3(oAmb.Cartella & "/COPIA.MDB", "SELECT COUNT(*) FROM ANAG_CLI"))
+        Assert.AreEqual("3", AmbienteProva.Sqlite3(oAmb.Cartella & "/COPIA.MDB", "SELECT COUNT(*) FROM ANAG_CLI"))
         ' le righe arrivano con i valori come sono, date e Sì/No compresi
         Const sArticoli As String = "SELECT ARTICOLO, DATA_COD, FITOFARM FROM ARTICOLI ORDER BY ARTICOLO"
         Assert.AreEqual(AmbienteProva.Sqlite3(oAmb.CartellaDati & "CONTAB01.MDB", sArticoli), AmbienteProva.Sqlite3(oAmb.Cartella & "/COPIA.MDB", sArticoli))
@@ -125,12 +128,28 @@ Public Class TestAltreMaschere
     Public Sub LaListaClientiFiltraEScegli()
         Using f As New valvaNor.frmListClienti With {.sRagSocPass = ""}
             f.Show()
-            Assert.AreEqual(2, f.DgClienti.Rows.Count)
+            Assert.AreEqual(3, f.DgClienti.Rows.Count)
+            ' %, [ e * si cercano come testo
+            f.txtCerca.Text = "50% [s"
+            Assert.AreEqual(1, f.DgClienti.Rows.Count)
             f.txtCerca.Text = "ross"
             Assert.AreEqual(1, f.DgClienti.Rows.Count)
             f.DgClienti.Rows(0).Selected = True
             f.cmdOK.PerformClick()
             Assert.AreEqual(30, Globale.gblClienteSel.Cliente)
+        End Using
+    End Sub
+
+    <Test>
+    Public Sub LaListaMarcheFiltraEScegli()
+        Using f As New valvaNor.frmListMarche With {.sDescMarcacPass = ""}
+            f.Show()
+            Assert.AreEqual(2, f.DgMarche.Rows.Count)
+            f.txtCerca.Text = "10% [p"
+            Assert.AreEqual(1, f.DgMarche.Rows.Count)
+            f.DgMarche.Rows(0).Selected = True
+            f.cmdOK.PerformClick()
+            Assert.AreEqual("M10", Globale.gblMarcaSel)
         End Using
     End Sub
 End Class

@@ -80,4 +80,42 @@ Public Class TestDatabase
         Globale.CreaRsAdo("SELECT MID(B.MARCA, 2, 2) + ' ' + A.ANNO AS X FROM BOLLET AS A INNER JOIN BOLLED AS B ON A.ANNO = B.ANNO", 2)
         Assert.AreEqual("BC 2027", Globale.DBT2T(Globale.dtAdo, 0, "X"))
     End Sub
+
+    <Test>
+    Public Sub TabellaEsportataInXmlSiReimporta()
+        oAmb.Esegui(2, "INSERT INTO TAB_BAN_PAG (CODICE, DESCRIZIONE) VALUES (""X1"", ""BANCA & C."")")
+        Dim sFile As String = Path.Combine(oAmb.Cartella, "banche.xml")
+        Assert.IsTrue(Globale.ExpTable2XML("2", "TAB_BAN_PAG", "SELECT * FROM TAB_BAN_PAG WHERE CODICE = ""X1""", sFile))
+        oAmb.Esegui(2, "DELETE FROM TAB_BAN_PAG WHERE CODICE = ""X1""")
+        Globale._ImpTableFromXML("2", "TAB_BAN_PAG", sFile)
+        Assert.AreEqual("1|X1|BANCA & C.", AmbienteProva.Sqlite3(oAmb.CartellaDati & "CONTAB01.MDB", "SELECT COUNT(*), CODICE, DESCRIZIONE FROM TAB_BAN_PAG WHERE CODICE = 'X1'"))
+    End Sub
+
+    ' con SQL Server: l'istruzione convertita (apici, LIKE con %) è quella eseguita; le date in italiano
+    <Test>
+    Public Sub ConversioniPerSqlServer()
+        Dim s As String = "UPDATE T SET A = ""l'x"" WHERE B LIKE ""AB*"""
+        Globale.ControllaStmt(s)
+        Assert.AreEqual("UPDATE T SET A = 'l''x' WHERE B LIKE 'AB%'", s)
+        Try
+            Globale.gblConnectDB = "SQL"
+            Globale.gblConnectDBlanguage = "ITALIAN"
+            Assert.AreEqual("""03/02/2026""", Globale.D2DB("03/02/2026"))
+        Finally
+            Globale.gblConnectDB = "ACCESS2000"
+            Globale.gblConnectDBlanguage = ""
+        End Try
+    End Sub
+
+    <Test>
+    Public Sub IlLogCreaLaSuaCartella()
+        Dim sCartella As String = Globale.gblPathIniLOG
+        Try
+            Globale.gblPathIniLOG = Path.Combine(oAmb.Cartella, "LOGNUOVI") & "/"
+            Globale.ScriviLOG("prova", Globale.LogMSG)
+            Assert.AreEqual(1, Directory.GetFiles(Globale.gblPathIniLOG).Length)
+        Finally
+            Globale.gblPathIniLOG = sCartella
+        End Try
+    End Sub
 End Class

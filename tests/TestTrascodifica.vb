@@ -78,13 +78,17 @@ Public Class TestTrascodifica
         Next
         Globale.sSQLpass = " SELECT A.FORNITORE, A.CODICE2, A.RAG_SOC1 + ' ' + A.RAG_SOC2, A.PART_IVA, A.COD_FISC, A.INDIRIZZO_LEG, A.CITTA_LEG " &
                            " FROM ANAG_FOR AS A INNER JOIN TAB_TRA_CLIFOR AS B ON A.FORNITORE = B.CLI_FOR WHERE B.COD_TRA = ""File PDF"" ORDER BY A.RAG_SOC1 "
-        Using f As New valvaNor.frmListTab With {.sCercaPass = "", .sTipoDbPass = 2}
+        ' il testo passato va nella casella già all'apertura
+        Using f As New valvaNor.frmListTab With {.sCercaPass = "ARGO", .sTipoDbPass = 2}
             f.Show()
             Assert.AreEqual(2, f.DgListTab.Rows.Count)
             Assert.AreEqual("ARGO SRL", f.DgListTab.Rows(0).Cells(2).Value)
             f.txtCerca.Text = "1234"
             Assert.AreEqual(1, f.DgListTab.Rows.Count)
             Assert.AreEqual(1234, f.DgListTab.Rows(0).Cells(0).Value)
+            ' un numero con la virgola decimale
+            f.txtCerca.Text = "1234,0"
+            Assert.AreEqual(1, f.DgListTab.Rows.Count)
         End Using
     End Sub
 End Class

@@ -707,7 +707,7 @@ Public Module Globale
             DT2T = ""
             Exit Function
         End If
-        DT2T = String.Format(dtDate, "dd/MM/yyyy")
+        DT2T = Format(dtDate, "dd/MM/yyyy")
     End Function
     '       ******************************************************************************************************************************
     '       converte una data in stringa formato dd/mm/yyyy  hh:mm:ss
@@ -717,7 +717,7 @@ Public Module Globale
             DTTIME2T = ""
             Exit Function
         End If
-        DTTIME2T = String.Format(dtDate, "dd/MM/yyyy hh:mm:ss")
+        DTTIME2T = Format(dtDate, "dd/MM/yyyy HH:mm:ss")
     End Function
 
     '       ******************************************************************************************************************************
@@ -853,7 +853,7 @@ Public Module Globale
 
         If gblConnectDB = "SQL" Or UCase(gblConnectDB) = "SQLXP" Then
             If UCase(gblConnectDBlanguage) = "ITALIAN" Then
-                D2DB = Chr(34) & spTesto & Chr(34)
+                D2DB = Chr(34) & Format(dtData, "dd/MM/yyyy") & Chr(34)
             Else
                 D2DB = Chr(34) & Microsoft.VisualBasic.Trim(Str(dtData.Year)) & "/" & Microsoft.VisualBasic.Trim(Str(dtData.Month)) & "/" & Microsoft.VisualBasic.Trim(Str(dtData.Day)) & Chr(34)
 
@@ -948,7 +948,7 @@ Public Module Globale
     '       funziona bene solo se si utilizza il Database SQLSERVER,. ACCESS
     Public Function T2DATE(ByVal spDataIn As String) As String
         If IsDate(spDataIn) Then
-            T2DATE = String.Format(CDate(spDataIn), "dd/MM/yyyy")
+            T2DATE = Format(CDate(spDataIn), "dd/MM/yyyy")
         Else
             T2DATE = ""
         End If
@@ -961,7 +961,7 @@ Public Module Globale
     '       funziona bene solo se si utilizza il Database SQLSERVER,. ACCESS
     Public Function T2DATETIME(ByVal spDataIn As String) As String
         If IsDate(spDataIn) Then
-            T2DATETIME = String.Format(CDate(spDataIn), "dd/MM/yyyy hh:mm:ss")
+            T2DATETIME = Format(CDate(spDataIn), "dd/MM/yyyy HH:mm:ss")
         Else
             T2DATETIME = ""
         End If
@@ -1696,7 +1696,7 @@ Public Module Globale
     End Sub
     '       ******************************************************************************************************************************
     ' tratta le stringhe like in modo da essere compatibile con il database utilizzato (SQLSERVER, ACCESS)
-    Public Sub ControllaStmt(ByVal sql As String)
+    Public Sub ControllaStmt(ByRef sql As String)
 
         Dim sstmtconv As String
         Dim indice As Long
@@ -1898,7 +1898,7 @@ Public Module Globale
     '       converte una data in stringa formato dd/mm/yyyy
     Public Function DtoDDMMYYYY(ByVal DataIn As String) As String
         If IsDate(DataIn) Then
-            DtoDDMMYYYY = Mid(String.Format(DataIn, "dd/MM/yyyy"), 1, 10)
+            DtoDDMMYYYY = Mid(Format(CDate(DataIn), "dd/MM/yyyy"), 1, 10)
         Else
             DtoDDMMYYYY = ""
         End If
@@ -1947,6 +1947,7 @@ Public Module Globale
                 sFile = gblPathIniLOG + "CNSCONT.LOG"
             End If
 
+            System.IO.Directory.CreateDirectory(gblPathIniLOG) ' crea la cartella se non esiste
             Dim objWriter As New System.IO.StreamWriter(sFile, True) ' crea il file se non esiste
             objWriter.WriteLine(sGblPrefissoFileLog2 & Microsoft.VisualBasic.Now & " " & bb)
             objWriter.Close()
@@ -2073,13 +2074,18 @@ Public Module Globale
         Dim SQL As String
         SQL = "SELECT * from " & sTabella
         Dim DA_Clienti As New OleDb.OleDbDataAdapter(SQL, AdoContabil)
+        ' la SELECT nella transazione aperta; l'INSERT delle righe lette lo ricava il CommandBuilder
+        DA_Clienti.SelectCommand.Transaction = TrContabil
+        Dim CB_Clienti As New OleDb.OleDbCommandBuilder(DA_Clienti)
         Dim DS_Clienti As New DataSet(sTabella)
         DS_Clienti.ReadXml(sNomeFileXml)
         DA_Clienti.FillSchema(DS_Clienti, SchemaType.Source)
         DS_Clienti.GetChanges()
         Try
-            DA_Clienti.Update(DS_Clienti)
+            ' le righe sono nella tabella letta dal file (la prima), non in quella dello schema
+            DA_Clienti.Update(DS_Clienti.Tables(0))
         Catch myEx As Exception
+            dDbTrRollback(2)
             Throw myEx
 
         End Try
@@ -2322,7 +2328,9 @@ gesError:
     ' Applica l'XSLT al file di input e scrive il risultato su file
     ' (input e output = path completa di file)
     Public Function applyXslt2(ByVal sInputFilePath As String, ByVal sXSLTFilePath As String, ByVal sOutputFilePath As String) As String
-        Shell(gblAppPath + "\msxsl.exe " & sInputFilePath & " " & sXSLTFilePath & " -o " & sOutputFilePath, , False)
+        ' percorsi tra virgolette; si aspetta la fine di msxsl, e un risultato vecchio non vale come nuovo
+        If Dir(sOutputFilePath, FileAttribute.Normal) <> "" Then Kill(sOutputFilePath)
+        Shell(Chr(34) & gblAppPath + "\msxsl.exe" & Chr(34) & " " & Chr(34) & sInputFilePath & Chr(34) & " " & Chr(34) & sXSLTFilePath & Chr(34) & " -o " & Chr(34) & sOutputFilePath & Chr(34), , True)
 
         If Dir(sOutputFilePath, FileAttribute.Normal) <> "" Then
             applyXslt2 = True
@@ -2828,7 +2836,7 @@ Optional ByVal spRegistro As String = "", Optional ByVal spMovimento As String =
         End If
         vIndice = 0
         vTrovato = False
-        Do While vIndice < UBound(pVetCod)
+        Do While vIndice <= UBound(pVetCod)
             If pVetCod(vIndice) = pCod Then
                 vTrovato = True
                 Exit Do

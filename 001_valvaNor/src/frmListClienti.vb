@@ -62,8 +62,8 @@ Public Class frmListClienti
 
         Dim dv As DataView = New DataView(dtClienti)
         ' Filters the rows already loaded, without querying again; quotes are doubled, so l'arte
-        ' becomes l''arte.
-        dv.RowFilter = String.Format("RAG_SOC1 LIKE '%{0}%' OR RAG_SOC2 LIKE '%{0}%'", Me.txtCerca.Text.Replace("'", "''"))
+        ' becomes l''arte, and *, %, [ and ] go in brackets, so 50% is searched as text.
+        dv.RowFilter = String.Format("RAG_SOC1 LIKE '%{0}%' OR RAG_SOC2 LIKE '%{0}%'", System.Text.RegularExpressions.Regex.Replace(Me.txtCerca.Text.Replace("'", "''"), "[\[\]*%]", "[$0]"))
         DgClienti.DataSource = dv
     End Sub
 

@@ -99,8 +99,9 @@ Public Class frmListMarche
     If bCaricaForm = False Then
       'FILTRA IL DATAGRID
       Dim dv As New DataView(dtMarhe)
-      ' Quotes are doubled for the RowFilter string literal.
-      Dim sFiltro As String = txtCerca.Text.Replace("'", "''")
+      ' Quotes are doubled for the RowFilter string literal, and *, %, [ and ] go in brackets so
+      ' they are searched as text.
+      Dim sFiltro As String = System.Text.RegularExpressions.Regex.Replace(txtCerca.Text.Replace("'", "''"), "[\[\]*%]", "[$0]")
       ' Filters only the rows from the last query, whose column names depend on the active toggle.
       If ChkInt.Checked = True Then
         dv.RowFilter = String.Format("CODICE LIKE '%{0}%' OR DESCRIZIONE LIKE '%{0}%'", sFiltro)

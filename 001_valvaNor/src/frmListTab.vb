@@ -83,6 +83,9 @@ Public Class frmListTab
 
     Private Sub txtCerca_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtCerca.TextChanged
         Dim nLen As Long
+        ' Setting the passed text during Load fires this event before the grid has columns; the
+        ' flag skips it.
+        If bCaricaForm Then Exit Sub
         ' With no column chosen, the search uses a column named DESCRIZIONE, or else the first
         ' column, with that column's type taken from its Tag, as a header click does.
         If sColonnaSel = "" Then
@@ -135,14 +138,16 @@ Public Class frmListTab
         Dim ociera As DataView
         If sColonnaSel <> "" Then
             If sTipoColonnaSel = "N" Then
-                ' If a numeric column gets non-numeric text, the grid keeps its previous rows.
+                ' If a numeric column gets non-numeric text, the grid keeps its previous rows. The
+                ' number goes into the filter with a point, as Str writes it: 2,5 becomes 2.5.
                 If IsNumeric(txtCerca.Text) Then
-                    ociera = New DataView(dtListTab, sColonnaSel & " = " & txtCerca.Text, IIf(sTipoSort = "A", sColonnaSel & " Asc", sColonnaSel & " Desc"), DataViewRowState.CurrentRows)
+                    ociera = New DataView(dtListTab, sColonnaSel & " = " & Str(CDec(txtCerca.Text)), IIf(sTipoSort = "A", sColonnaSel & " Asc", sColonnaSel & " Desc"), DataViewRowState.CurrentRows)
                     DgListTab.DataSource = ociera
                 End If
             Else
-                ' Single quotes are doubled so the typed text cannot end the LIKE literal early.
-                ociera = New DataView(dtListTab, sColonnaSel & " LIKE '" & sGblChrLike & Replace(txtCerca.Text, "'", "''") & sGblChrLike & "' ", IIf(sTipoSort = "A", sColonnaSel & " Asc", sColonnaSel & " Desc"), DataViewRowState.CurrentRows)
+                ' Single quotes are doubled so the typed text cannot end the LIKE literal early, and
+                ' *, %, [ and ] go in brackets so they are searched as text.
+                ociera = New DataView(dtListTab, sColonnaSel & " LIKE '" & sGblChrLike & System.Text.RegularExpressions.Regex.Replace(Replace(txtCerca.Text, "'", "''"), "[\[\]*%]", "[$0]") & sGblChrLike & "' ", IIf(sTipoSort = "A", sColonnaSel & " Asc", sColonnaSel & " Desc"), DataViewRowState.CurrentRows)
                 DgListTab.DataSource = ociera
             End If
         Else

@@ -5,7 +5,8 @@ Public Class fx31Mail
 
     ''' <summary>
     ''' Returns True and closes the form only when every MAPI step runs without raising an error;
-    ''' otherwise it logs the error, signs off and returns False, leaving the form open.
+    ''' otherwise it logs the error, signs off and returns False, leaving the form open. A missing
+    ''' recipient or attachment file is shown and returns False before anything is sent.
     ''' </summary>
     Function SendEmail(spMailFrom As String, spMailTo As String, spMmailSubject As String, spMailText As String, spFileAttach As String) As Boolean
 
@@ -16,6 +17,7 @@ Public Class fx31Mail
         '
         If spMailTo = "" Then
             MsgBox("Impossibile inviare l'email: verificare che il destinatario abbia un indirizzo e-mail valido")
+            Return False
         End If
 
         '
@@ -25,6 +27,7 @@ Public Class fx31Mail
             'File inserito: controlla che esista
             If Dir(spFileAttach, FileAttribute.Normal) = "" Then
                 MsgBox("Impossibile inviare l'email: il file da allegare " & spFileAttach & " non esiste.")
+                Return False
             End If
         End If
 
@@ -32,8 +35,8 @@ Public Class fx31Mail
         With MAPISession1
             .DownLoadMail = False
             .LogonUI = True
-            .SignOn()
             .NewSession = True
+            .SignOn()
 
             '***Utilizza la sessione con i Messages
             MAPIMessages1.SessionID = .SessionID
@@ -62,7 +65,8 @@ Public Class fx31Mail
 errMail:
         ScriviLOG("MAPI - Errore nell'invio della mail " & Err.Number, "4")
         ScriviLOG("MAPI - Descrizione: " & Err.Description, "4")
-        MAPISession1.SignOff()
+        ' senza sessione aperta (SignOn fallito) non c'è nulla da chiudere
+        If MAPISession1.SessionID <> 0 Then MAPISession1.SignOff()
         ScriviLOG("MAPI - Signoff+ERR ", "4")
         Return False
 
