@@ -22,7 +22,7 @@ Public Class TestB2B
     Public Sub EsportaIlDdtNellaCartellaDelCliente()
         oAmb.Esegui(2, "INSERT INTO ANAG_CLI (CLIENTE, RAG_SOC1, PART_IVA, OBSOLETO) VALUES (20, ""CLIENTE B"", ""12300000000"", 0)",
                        "INSERT INTO BOLLET (ANNO, NRO_REG, CLIENTE, NRO_DOC, DATA_REG) VALUES (""2026"", 3, 20, ""3"", " & Globale.DtoN("10/11/2026") & ")",
-                       "INSERT INTO BOLLED (ANNO, NRO_REG, NRIGA, MARCA, ARTICOLO, QTA, PREZZO, NDEC) VALUES (""2026"", 3, 1, ""ABC"", ""TUBO1"", 3, 4.5, ""2"")",
+                       "INSERT INTO BOLLED (ANNO, NRO_REG, NRIGA, MARCA, ARTICOLO, DESCRI, QTA, PREZZO, NDEC) VALUES (""2026"", 3, 1, ""ABC"", ""TUBO1"", ""Tubo & raccordo"", 3, 4.5, ""2"")",
                        "INSERT INTO BOLLED (ANNO, NRO_REG, NRIGA, MARCA, ARTICOLO, QTA, PREZZO, NDEC) VALUES (""2026"", 3, 2, ""ABC"", ""RAC1"", 2, 1.25, ""2"")")
         Using oRisposte As New RispostaMessaggi, f As New CalteVia.frmExpDDT
             f.Show()
@@ -34,6 +34,7 @@ Public Class TestB2B
             Dim oXml As New XmlDocument
             oXml.Load(Path.Combine(oFtp.Cartella, "B2B", "12300000000", "DTV&2026&3&01234567890&0.xml"))
             Assert.AreEqual(2, oXml.GetElementsByTagName("RIGA").Count)
+            Assert.AreEqual("Tubo & raccordo", oXml.GetElementsByTagName("DESC")(0).InnerText)
             Globale.CreaRsAdo("SELECT DATA_SPED FROM BOLLET WHERE NRO_REG = 3", 2)
             Assert.AreEqual(Date.Today, Globale.dtAdo.Rows(0)("DATA_SPED"))
 

@@ -57,7 +57,8 @@ Public Class TestImportazione
                               35, "MT", 36, "10", 37, "1,5", 38, "0", 39, "0", 40, "0", 45, "1,5", 46, "15", 49, "22")}
             Case "DEMO"
                 Return {Riga(1, "C", 41, "DOC000000123", 53, "20261215"),
-                        Riga(1, "D", 141, "ABC", 144, "ART004", 173, "Lampada", 208, "NR", 216, "00000300", 228, "00000012500", 242, "1000", 246, "0000000003375", 264, "22")}
+                        Riga(1, "D", 141, "ABC", 144, "ART004", 173, "Lampada", 208, "NR", 216, "00000300", 228, "00000012500", 242, "1000", 246, "0000000003375", 264, "22"),
+                        Riga(1, "D", 141, "ABC", 144, "ART014", 173, "Omaggio", 208, "NR")}
             Case "SACCHI"
                 Return {Riga(1, "XX", 4, "D", 6, "20260000123", 17, "20261215", 25, "0001", 39, "ABC", 42, "ART005", 59, "Raccordo", 119, "PZ",
                              121, "00000004", 129, "000", 132, "00000002", 140, "50000")}
@@ -66,11 +67,11 @@ Public Class TestImportazione
                         "12345;1;D1;Destinazione;F1;T;20251215;1;P1;ABCART009;Tubo rame;MT;12.5;40.00"}
             Case "EMMEPI"
                 Return {"BH testata",
-                        Riga(1, "BD", 3, "M100", 23, "15/12/2026", 36, "ABC", 39, "ART006", 69, "Interruttore", 169, "ABC", 172, "ABC", 175, "MET006",
+                        Riga(1, "BD", 3, "M100", 23, "15/12/2026", 36, "ABC", 39, "ART006", 69, "Interruttore & presa", 169, "ABC", 172, "ABC", 175, "MET006",
                              205, "PZ", 207, "2", 222, "7,5", 237, "0", 255, "7,5", 270, "15", 285, "22")}
             Case "IDROCENTRO"
                 Return {Riga(1, "01", 13, "20261215", 21, "000000045", 30, "IDRO"),
-                        Riga(1, "02", 7, "ART007", 22, "Rubinetto", 52, "NR", 54, "0000003", 61, "00", 63, "00000000010", 74, "00000", 92, "22", 140, "00000000030", 151, "00")}
+                        Riga(1, "02", 7, "ART007", 22, "Rubinetto", 52, "NR", 54, "0000003", 61, "00", 63, "00000000010", 74, "00000", 92, "22", 140, "00000000030", 151, "00"), ""}
             Case Else ' ARGO
                 Return {"ARGO FORNITURE SRL", "Documento N. : A-55", "Data   : 15/12/2026", "Destinatario: AZIENDA DI PROVA",
                         "Vettore/Articolo  Descrizione           UM  Quantita  Prezzo   Importo  IVA",
@@ -109,6 +110,8 @@ Public Class TestImportazione
         Dim oXml As New XmlDocument
         oXml.Load(Path.Combine(sCartella, sXml))
         Assert.AreEqual(sArticolo, oXml.GetElementsByTagName("RIGA")(0)("ART").InnerText.Trim())
+        ' ogni riga ha il suo articolo (una riga vuota in fondo al file non ne aggiunge una)
+        Assert.IsFalse(oXml.GetElementsByTagName("ART").Cast(Of XmlNode)().Any(Function(n) n.InnerText.Trim() = ""))
         Dim sOrig As String = If(sTracciato = "SACCHI2025", "SACCHI", sTracciato)
         Assert.IsTrue(File.Exists(Path.Combine(sCartella, "ORIG", sOrig, sFile)), "originale in ORIG/" & sOrig)
         Assert.IsFalse(File.Exists(Path.Combine(sCartella, sFile)))

@@ -44,8 +44,11 @@ Public Class TestTrascodifica
         End Using
         Globale.WriMyIni("TRASCODIFICA", "PASSWORD", "segreta")
         Assert.IsTrue(File.Exists(Path.Combine(sCartella, "bolla.pdf")))
-        Using f As New CalteVia.FrmImport
+        Using oRisposte As New RispostaMessaggi, f As New CalteVia.FrmImport
             f.Show()
+            ' con un token scaduto l'invio fallisce una volta; il successivo chiede un token nuovo
+            GetType(CalteVia.FrmImport).GetField("sToken", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(f, "scaduto")
+            Assert.IsFalse(f.fChiamaTrascodificaPDF(sCartella, "bolla.pdf", "08888888888", "ARGO", "01234"))
             Assert.IsTrue(f.fChiamaTrascodificaPDF(sCartella, "bolla.pdf", "08888888888", "ARGO", "01234"))
         End Using
         Dim oXml As New XmlDocument

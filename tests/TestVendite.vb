@@ -40,6 +40,15 @@ Public Class TestVendite
 
             f.cmdDesel.PerformClick()
             Assert.AreEqual("", f.txtTotSel.Text)
+            ' un clic sulla casella Sel della prima riga (4 x 10) entra subito nel totale: la casella
+            ' cambia in modifica, poi la griglia solleva CellContentClick
+            f.dgVen.CurrentCell = f.dgVen.Rows(0).Cells("Sel")
+            f.dgVen.BeginEdit(False)
+            CType(f.dgVen.CurrentCell, DataGridViewCheckBoxCell).EditingCellFormattedValue = True
+            f.dgVen.NotifyCurrentCellDirty(True)
+            GetType(DataGridView).GetMethod("OnCellContentClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f.dgVen, {New DataGridViewCellEventArgs(0, 0)})
+            Assert.AreEqual("40,00", f.txtTotSel.Text)
+            f.dgVen.EndEdit() ' come quando si esce dalla griglia
             vRighe(0)("Sel") = True
             vRighe(1)("Sel") = True
             f.txtAnnoFatt.Text = "2026"
@@ -56,6 +65,13 @@ Public Class TestVendite
             Assert.AreEqual({"A1|2|102|", "A1|8|102|ERR"}, Righe(f).Where(Function(r) r("Articolo") = "A1").
                             Select(Function(r) r("Articolo") & "|" & CInt(r("Qta")) & "|" & r("IdRigaDDT") & "|" & r("Stato")).ToArray())
             Assert.AreEqual("Marca & co", Righe(f)(0)("DescMarca"))
+
+            ' una fattura che non c'è: nessuna riga scritta
+            f.txtNumFatt.Text = "99"
+            f.cmdImportFatt.PerformClick()
+            Globale.CreaRsAdo("SELECT COUNT(*) AS N FROM FVENDD WHERE NRO_INT = 0", 2)
+            Assert.AreEqual(0, Globale.dbN2N(Globale.dtAdo, 0, "N"))
+            Assert.AreEqual("Fattura 2026/99 non trovata", oRisposte.Testi.Last())
         End Using
     End Sub
 End Class

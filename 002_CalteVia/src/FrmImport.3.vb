@@ -62,7 +62,7 @@ Partial Public Class FrmImport
         ' date keeps its dashes here, and only the XML element gets slashes.
         Dim sNomeFile As String = "DTV&" & Mid(dDATA_DOC, 7, 4) & "&" & sNUM_DOC & "&" & dDATA_DOC & "&" & sPart_Iva & "&" & Trim(Str(nFornitore)) & ".xml"
 
-        FileOpen(idFileDOC, sPathFileTemp & "\" & sNomeFile, OpenMode.Output)
+        FileOpen(idFileDOC, PercorsoFileTemp(sPathFileTemp, sNomeFile), OpenMode.Output)
         sRigaDOC = "<?xml version=""1.0"" encoding=""ISO-8859-1"" standalone=""no"" ?>"
         Print(idFileDOC, sRigaDOC)
         sRigaDOC = "<dataroot>"
@@ -111,9 +111,8 @@ Partial Public Class FrmImport
             Print(idFileDOC, sRigaDOC)
             nRec = Val(Mid(vRecDEMO(cRigheDoc), 246, 13).Trim)
             nNetto = nRec / 100
-            ' Both operands are Decimal, so a row with zero quantity raises DivideByZeroException
-            ' here.
-            nPrezzoSCONTATO = nNetto / nQta
+            ' A zero quantity (also a blank or short line) writes 0 instead of dividing.
+            nPrezzoSCONTATO = If(nQta = 0, 0, nNetto / nQta)
             sRigaDOC = "<PREZZO_SC>" & N2T(nPrezzoSCONTATO, 4) & "</PREZZO_SC>"
             Print(idFileDOC, sRigaDOC)
             sRigaDOC = "<NETTO>" & N2T(nNetto, 2) & "</NETTO>"
@@ -168,6 +167,8 @@ Partial Public Class FrmImport
 
         idFileDOC = FreeFile()
         FileOpen(idFileDOC, spNomeFile, OpenMode.Input)
+        ' The shared array is emptied first, so no line of a previous file is left in it.
+        ReDim vRecSACCHI(-1)
         Do While Not EOF(idFileDOC)
             ' cRigheDoc starts at 0 as an Integer default. Each pass grows the shared array by one
             ' slot, leaving it exactly as long as the file.
@@ -214,7 +215,7 @@ Partial Public Class FrmImport
                 ' name segments.
                 Dim sNomeFile As String = "DTV&" & Mid(sToldo, 1, 4) & "&" & Mid(sToldo, 5, 7) & "&" & sPart_Iva & "&" & Trim(Str(nFornitore)) & ".xml"
 
-                FileOpen(idFileDOC, sPathFileTemp & "\" & sNomeFile, OpenMode.Output)
+                FileOpen(idFileDOC, PercorsoFileTemp(sPathFileTemp, sNomeFile), OpenMode.Output)
                 sTESTA = "<?xml version=""1.0"" encoding=""ISO-8859-1"" standalone=""no"" ?>"
                 Print(idFileDOC, sTESTA)
                 sTESTA = "<dataroot>"
@@ -338,6 +339,7 @@ Partial Public Class FrmImport
 
         idFileDOC = FreeFile()
         FileOpen(idFileDOC, spNomeFile, OpenMode.Input)
+        ReDim vRecSACCHI(-1)
         Do While Not EOF(idFileDOC)
             ReDim Preserve vRecSACCHI(cRigheDoc)
             vRecSACCHI(cRigheDoc) = LineInput(idFileDOC)
@@ -396,7 +398,7 @@ Partial Public Class FrmImport
 
                 Dim sNomeFile As String = "DTV&" & Mid(sXML_TOLDO_OLD, 1, 4) & "&" & Mid(sXML_TOLDO_OLD, 5) & "&" & sPart_Iva & "&" & Trim(Str(nFornitore)) & ".xml"
 
-                FileOpen(idFileDOC, sPathFileTemp & "\" & sNomeFile, OpenMode.Output)
+                FileOpen(idFileDOC, PercorsoFileTemp(sPathFileTemp, sNomeFile), OpenMode.Output)
                 sTESTA = "<?xml version=""1.0"" encoding=""ISO-8859-1"" standalone=""no"" ?>"
                 Print(idFileDOC, sTESTA)
                 sTESTA = "<dataroot>"

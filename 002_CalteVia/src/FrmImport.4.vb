@@ -283,6 +283,8 @@ Partial Public Class FrmImport
 
         NumFileOut = FreeFile()
         FileOpen(NumFileOut, spNomeFile, OpenMode.Input)
+        ' emptied first, as in LeggiFileEleGru01, so no line of a previous file is left
+        ReDim vRecBS(-1)
         I = 0
 
         While Not EOF(NumFileOut)

@@ -252,8 +252,9 @@ Partial Public Class FrmImport
             sDescriDoc = "<ART>" + XArt + "</ART>"
             Print(fn, sDescriDoc)
             '
-            XDesc = Trim(Mid(vRecEMMEPI(m), 69, 100))
-            ' "<" and ">" become "-" so a description cannot open or close an element.
+            XDesc = VerificaXml(Trim(Mid(vRecEMMEPI(m), 69, 100)))
+            ' After VerificaXml ("&" escaped), "<" and ">" become "-" so a description cannot open
+            ' or close an element.
             XDesc = Replace(XDesc, "<", "-")
             XDesc = Replace(XDesc, ">", "-")
             sDescriDoc = "<DESC>" + XDesc + "</DESC>"
@@ -350,10 +351,10 @@ vaiavanti:
         fn = FreeFile()
         FileOpen(fn, spNomeFile, OpenMode.Input)
         Do While Not EOF(fn)
-            ReDim Preserve vRecIDROCENTRO(i)
             spTestoAtt = LineInput(fn)
             ' Blank lines are not kept, so indexes below count only non-empty records.
             If Trim(spTestoAtt) <> "" Then
+                ReDim Preserve vRecIDROCENTRO(i)
                 vRecIDROCENTRO(i) = spTestoAtt
                 i += 1
             End If

@@ -115,30 +115,31 @@ Public Class FrmVerificaConsegnato
         m = 0
         ' This is a merge over two sorted lists. It runs until both are used up, over the delivered
         ' rows only (the k read before any "* " row is appended): those that no invoice reaches
-        ' keep their whole delivered quantity.
+        ' keep their whole delivered quantity, and invoices left after the last delivered row are
+        ' appended like those between them.
         While Not (FineVen And FineFatt)
             If i >= k Then FineVen = True
             If j >= valvaNor.Globale.dtAdo.Rows.Count Then FineFatt = True
-            If FineVen Then
-                j = j + 1       'consuma fatture senza bolle
+            If FineVen And FineFatt Then
+                ' both lists used up: the loop ends
             ElseIf FineFatt Then
                 dtVen.Rows(i)("QtaFatt") = 0
                 dtVen.Rows(i)("QtaRes") = dbN2N(dtVen, i, "QtaCons")
                 i = i + 1
-            ElseIf Trim(DBT2T(dtVen, i, "MARCA")) = Trim(DBT2T(valvaNor.Globale.dtAdo, j, "MARCA")) And Trim(DBT2T(dtVen, i, "ARTICOLO")) = Trim(DBT2T(valvaNor.Globale.dtAdo, j, "ARTICOLO")) Then
+            ElseIf Not FineVen AndAlso (Trim(DBT2T(dtVen, i, "MARCA")) = Trim(DBT2T(valvaNor.Globale.dtAdo, j, "MARCA")) And Trim(DBT2T(dtVen, i, "ARTICOLO")) = Trim(DBT2T(valvaNor.Globale.dtAdo, j, "ARTICOLO"))) Then
                 dtVen.Rows(i)("QtaFatt") = dbN2N(valvaNor.Globale.dtAdo, j, "QtaFatt")
                 dtVen.Rows(i)("QtaRes") = dbN2N(dtVen, i, "QtaCons") - dbN2N(valvaNor.Globale.dtAdo, j, "QtaFatt")
                 i = i + 1
                 j = j + 1
-            ElseIf Trim(DBT2T(dtVen, i, "MARCA")) = Trim(DBT2T(valvaNor.Globale.dtAdo, j, "MARCA")) And Trim(DBT2T(dtVen, i, "ARTICOLO")) < Trim(DBT2T(valvaNor.Globale.dtAdo, j, "ARTICOLO")) _
-            Or Trim(DBT2T(dtVen, i, "MARCA")) < Trim(DBT2T(valvaNor.Globale.dtAdo, j, "MARCA")) Then
+            ElseIf Not FineVen AndAlso (Trim(DBT2T(dtVen, i, "MARCA")) = Trim(DBT2T(valvaNor.Globale.dtAdo, j, "MARCA")) And Trim(DBT2T(dtVen, i, "ARTICOLO")) < Trim(DBT2T(valvaNor.Globale.dtAdo, j, "ARTICOLO")) _
+            Or Trim(DBT2T(dtVen, i, "MARCA")) < Trim(DBT2T(valvaNor.Globale.dtAdo, j, "MARCA"))) Then
                 ' If an article was delivered but never invoiced, its whole delivered quantity
                 ' remains.
                 dtVen.Rows(i)("QtaFatt") = 0
                 dtVen.Rows(i)("QtaRes") = dbN2N(dtVen, i, "QtaCons")
                 i = i + 1
-            ElseIf Trim(DBT2T(dtVen, i, "MARCA")) = Trim(DBT2T(valvaNor.Globale.dtAdo, j, "MARCA")) And Trim(DBT2T(dtVen, i, "ARTICOLO")) > Trim(DBT2T(valvaNor.Globale.dtAdo, j, "ARTICOLO")) _
-            Or Trim(DBT2T(dtVen, i, "MARCA")) > Trim(DBT2T(valvaNor.Globale.dtAdo, j, "MARCA")) Then
+            ElseIf FineVen OrElse (Trim(DBT2T(dtVen, i, "MARCA")) = Trim(DBT2T(valvaNor.Globale.dtAdo, j, "MARCA")) And Trim(DBT2T(dtVen, i, "ARTICOLO")) > Trim(DBT2T(valvaNor.Globale.dtAdo, j, "ARTICOLO")) _
+            Or Trim(DBT2T(dtVen, i, "MARCA")) > Trim(DBT2T(valvaNor.Globale.dtAdo, j, "MARCA"))) Then
                 m = m + 1
                 ' If an article was invoiced without a delivery, it is appended with a "* " prefix
                 ' and QtaCons 0.
@@ -177,7 +178,7 @@ Public Class FrmVerificaConsegnato
             ElseIf Trim(DBT2T(dtVen, i, "MARCA")) = Trim(DBT2T(valvaNor.Globale.dtAdo, j, "MARCA")) And Trim(DBT2T(dtVen, i, "ARTICOLO")) = Trim(DBT2T(valvaNor.Globale.dtAdo, j, "ARTICOLO")) Then
                 ' Credited quantity reduces the invoiced one, for example 7 invoiced and 2
                 ' credited gives 5.
-                dtVen.Rows(i)("QtaFatt") = dtVen.Rows(i)("QtaFatt") - dbN2N(valvaNor.Globale.dtAdo, j, "QtaFatt")
+                dtVen.Rows(i)("QtaFatt") = dbN2N(dtVen, i, "QtaFatt") - dbN2N(valvaNor.Globale.dtAdo, j, "QtaFatt")
                 dtVen.Rows(i)("QtaRes") = dbN2N(dtVen, i, "QtaCons") - dbN2N(dtVen, i, "QtaFatt")
                 i = i + 1
                 j = j + 1

@@ -310,12 +310,14 @@ Public Class frmExpDDT
                     sMarca = DBT2T(dtAdo2, iAdo2, "MARCA")
                     sArt = DBT2T(dtAdo2, iAdo2, "ARTICOLO")
 
-                    wr.WriteLine("<MARCA>" & sMarca & "</MARCA>")
-                    wr.WriteLine("<ART>" & sArt & "</ART>")
+                    ' "&" is written as "&amp;" in codes and descriptions, so the XML stays valid
+                    wr.WriteLine("<MARCA>" & Replace(sMarca, "&", "&amp;") & "</MARCA>")
+                    wr.WriteLine("<ART>" & Replace(sArt, "&", "&amp;") & "</ART>")
 
                     sDesc_Art = DBT2T(dtAdo2, iAdo2, "DESCRI")
                     ' Angle brackets would break the element structure, so they are replaced with
                     ' "-" in the free-text description.
+                    sDesc_Art = Replace(sDesc_Art, "&", "&amp;")
                     sDesc_Art = Replace(sDesc_Art, "<", "-")
                     sDesc_Art = Replace(sDesc_Art, ">", "-")
                     wr.WriteLine("<DESC>" & sDesc_Art & "</DESC>")
@@ -363,10 +365,11 @@ Public Class frmExpDDT
                         If dtAdo3.Rows.Count > 0 Then
                             wr.WriteLine("<DATI_ART>")
 
-                            wr.WriteLine("<DESC_MARCA>" & sMarcaDesc & "</DESC_MARCA>")
+                            wr.WriteLine("<DESC_MARCA>" & Replace(sMarcaDesc, "&", "&amp;") & "</DESC_MARCA>")
                             wr.WriteLine("<COD_BARRE>" & DBT2T(dtAdo3, 0, "COD_BARRE") & "</COD_BARRE>")
 
                             sArtDesc = DBT2T(dtAdo3, 0, "DESC_ART")
+                            sArtDesc = Replace(sArtDesc, "&", "&amp;")
                             sArtDesc = Replace(sArtDesc, "<", "-")
                             sArtDesc = Replace(sArtDesc, ">", "-")
                             wr.WriteLine("<DESC_ART>" & sArtDesc & "</DESC_ART>")

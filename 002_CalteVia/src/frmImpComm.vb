@@ -2,8 +2,8 @@ Imports valvaNor
 
 Public Class frmImpComm
     ''' <summary>
-    ''' Grid source, rebuilt from scratch on every refresh; its row order must match the grid's rows
-    ''' because import reads the tick from the grid and the data from this table by the same index.
+    ''' Grid source, rebuilt from scratch on every refresh. Import reads the tick from each grid row
+    ''' and the data from the table row bound to it, so a sorted grid imports the rows ticked.
     ''' </summary>
     Dim dtImp As New DataTable("grid")
     ''' <summary>
@@ -31,8 +31,10 @@ Public Class frmImpComm
 
 
         ' Columns are dropped too, so repeated refreshes don't add the same columns again. The grid
-        ' is unbound first: Mono's DataGridView would otherwise show one row too few.
+        ' is unbound first: Mono's DataGridView would otherwise show one row too few. A sort
+        ' made by a column header is dropped, since it refers to the columns being removed.
         dgImp.DataSource = Nothing
+        dtImp.DefaultView.Sort = ""
         dtImp.Rows.Clear()
         dtImp.Columns.Clear()
         dtImp.Columns.Add("Sel", Type.GetType("System.Boolean"))
@@ -136,12 +138,14 @@ Public Class frmImpComm
 
         For t = 0 To dtImp.Rows.Count - 1
             If dgImp.Rows(t).Cells("Sel").Value = True Then
-                m_ANNO = DBT2T(dtImp, t, "Anno")
-                m_NRO_REG = CInt(dbN2N(dtImp, t, "Commessa"))
-                m_DIPENDENTE = DBT2T(dtImp, t, "Operatore")
-                m_ORE_TOT = dbN2N(dtImp, t, "Ore Tot")
-                m_DATA_LAV = DB2DATE(dtImp, t, "Data Lavoro")
-                m_TIPO_LAV = DBT2T(dtImp, t, "Tipo Lavoro")
+                ' the data of grid row t, which after a sort by column header is not table row t
+                Dim r As Integer = dtImp.Rows.IndexOf(CType(dgImp.Rows(t).DataBoundItem, DataRowView).Row)
+                m_ANNO = DBT2T(dtImp, r, "Anno")
+                m_NRO_REG = CInt(dbN2N(dtImp, r, "Commessa"))
+                m_DIPENDENTE = DBT2T(dtImp, r, "Operatore")
+                m_ORE_TOT = dbN2N(dtImp, r, "Ore Tot")
+                m_DATA_LAV = DB2DATE(dtImp, r, "Data Lavoro")
+                m_TIPO_LAV = DBT2T(dtImp, r, "Tipo Lavoro")
 
                 ' An aggregate query always returns one row, even for a job order with no lines.
                 ' The new line takes max + 1; for example, NRIGA 4 gives 5.
@@ -171,71 +175,81 @@ Public Class frmImpComm
                 dtAdo.Dispose()
 
                 ' Each entry runs in its own pair of transactions on both databases, committed
-                ' below. Entries imported before a failure stay committed.
+                ' below, or rolled back if the entry fails. Entries imported before a failure stay
+                ' committed.
                 DbTrIni(2)
                 DbTrIni(5)
+                Try
 
-                m_NRIGA = m_NRIGA + 1
-                m_ORDRE = m_ORDRE + 1
-                m_IDRIGA = CInt(IncrNumAdo("****IDRIGA"))
+                    m_NRIGA = m_NRIGA + 1
+                    m_ORDRE = m_ORDRE + 1
+                    m_IDRIGA = CInt(IncrNumAdo("****IDRIGA"))
 
-                sSQL = "INSERT INTO COMMESSED ( "
-                sSQL = sSQL & "ANNO, "
-                sSQL = sSQL & "NRO_REG, "
-                sSQL = sSQL & "NRIGA, "
-                sSQL = sSQL & "IDRIGA, "
-                sSQL = sSQL & "PRORDINAMENTO, "
+                    sSQL = "INSERT INTO COMMESSED ( "
+                    sSQL = sSQL & "ANNO, "
+                    sSQL = sSQL & "NRO_REG, "
+                    sSQL = sSQL & "NRIGA, "
+                    sSQL = sSQL & "IDRIGA, "
+                    sSQL = sSQL & "PRORDINAMENTO, "
 
-                sSQL = sSQL & "MARCA, "
-                sSQL = sSQL & "ARTICOLO, "
-                sSQL = sSQL & "MAGAZ, "
-                sSQL = sSQL & "UN_MIS, "
-                sSQL = sSQL & "QTA,  "
-                sSQL = sSQL & "DATA_LAV, "
-                sSQL = sSQL & "TIPO_INT, "
-                sSQL = sSQL & "DESCRI) "
-                sSQL = sSQL & "VALUES ( "
-                sSQL = sSQL & T2DB(m_ANNO) & " , "
-                sSQL = sSQL & Str(m_NRO_REG) & " , "
-                sSQL = sSQL & Str(m_NRIGA) & " , "
-                sSQL = sSQL & Str(m_IDRIGA) & " , "
-                sSQL = sSQL & Str(m_ORDRE) & " , "
-                sSQL = sSQL & T2DB("@@@") & " , "
-                sSQL = sSQL & T2DB(m_DIPENDENTE) & " , "
-                sSQL = sSQL & T2DB("00") & " , "
-                sSQL = sSQL & T2DB(m_UN_MIS) & " , "
-                sDec = ControllaDecimali(m_ORE_TOT)
-                sSQL = sSQL & N2DB(m_ORE_TOT, sDec) & " , "
-                sSQL = sSQL & T2DB(m_DATA_LAV) & " , "
-                sSQL = sSQL & T2DB(m_TIPO_LAV) & " , "
-                sSQL = sSQL & T2DB(m_NOME_DIP) & " ) "
-                DbAgg(sSQL, 2)
+                    sSQL = sSQL & "MARCA, "
+                    sSQL = sSQL & "ARTICOLO, "
+                    sSQL = sSQL & "MAGAZ, "
+                    sSQL = sSQL & "UN_MIS, "
+                    sSQL = sSQL & "QTA,  "
+                    sSQL = sSQL & "DATA_LAV, "
+                    sSQL = sSQL & "TIPO_INT, "
+                    sSQL = sSQL & "DESCRI) "
+                    sSQL = sSQL & "VALUES ( "
+                    sSQL = sSQL & T2DB(m_ANNO) & " , "
+                    sSQL = sSQL & Str(m_NRO_REG) & " , "
+                    sSQL = sSQL & Str(m_NRIGA) & " , "
+                    sSQL = sSQL & Str(m_IDRIGA) & " , "
+                    sSQL = sSQL & Str(m_ORDRE) & " , "
+                    sSQL = sSQL & T2DB("@@@") & " , "
+                    sSQL = sSQL & T2DB(m_DIPENDENTE) & " , "
+                    sSQL = sSQL & T2DB("00") & " , "
+                    sSQL = sSQL & T2DB(m_UN_MIS) & " , "
+                    sDec = ControllaDecimali(m_ORE_TOT)
+                    sSQL = sSQL & N2DB(m_ORE_TOT, sDec) & " , "
+                    sSQL = sSQL & T2DB(m_DATA_LAV) & " , "
+                    sSQL = sSQL & T2DB(m_TIPO_LAV) & " , "
+                    sSQL = sSQL & T2DB(m_NOME_DIP) & " ) "
+                    DbAgg(sSQL, 2)
 
-                ' An entry is matched by year, job order, date and worker only. Every entry
-                ' sharing those four values is deleted or stamped together.
-                If bLight Then
-                    sSQL = "DELETE FROM LAVORAZIONI_COMMESSE "
-                    sSQL = sSQL & " WHERE ANNO = " & Str(CInt(m_ANNO))
-                    sSQL = sSQL & " AND   NRO_REG = " & Str(m_NRO_REG)
-                    sSQL = sSQL & " AND   DATA_LAV = #" & Format(CDate(m_DATA_LAV), "MM/dd/yyyy") & "#"
-                    sSQL = sSQL & " AND   DIPENDENTE = " & T2DB(m_DIPENDENTE)
-                    DbAgg(sSQL, 5)
-                Else
-                    ' Today's date, day first, e.g. 05/03/2024.
-                    sData_Import = Format(Now, "dd/MM/yyyy")
-                    sSQL = "UPDATE LAVORAZIONI_COMMESSE "
-                    sSQL = sSQL & " SET DATA_IMPORT = " & T2DB(sData_Import)
-                    sSQL = sSQL & " WHERE ANNO = " & Str(CInt(m_ANNO))
-                    sSQL = sSQL & " AND   NRO_REG = " & Str(m_NRO_REG)
-                    sSQL = sSQL & " AND   DATA_LAV = #" & Format(CDate(m_DATA_LAV), "MM/dd/yyyy") & "#"
-                    sSQL = sSQL & " AND   DIPENDENTE = " & T2DB(m_DIPENDENTE)
-                    DbAgg(sSQL, 5)
-                End If
+                    ' An entry is matched by year, job order, date and worker, and in normal mode by
+                    ' its work type too. In light mode the work type is blank, so every entry sharing
+                    ' the other four values is deleted together.
+                    If bLight Then
+                        sSQL = "DELETE FROM LAVORAZIONI_COMMESSE "
+                        sSQL = sSQL & " WHERE ANNO = " & Str(CInt(m_ANNO))
+                        sSQL = sSQL & " AND   NRO_REG = " & Str(m_NRO_REG)
+                        sSQL = sSQL & " AND   DATA_LAV = #" & Format(CDate(m_DATA_LAV), "MM/dd/yyyy") & "#"
+                        sSQL = sSQL & " AND   DIPENDENTE = " & T2DB(m_DIPENDENTE)
+                        DbAgg(sSQL, 5)
+                    Else
+                        ' Today's date, day first, e.g. 05/03/2024.
+                        sData_Import = Format(Now, "dd/MM/yyyy")
+                        sSQL = "UPDATE LAVORAZIONI_COMMESSE "
+                        sSQL = sSQL & " SET DATA_IMPORT = " & T2DB(sData_Import)
+                        sSQL = sSQL & " WHERE ANNO = " & Str(CInt(m_ANNO))
+                        sSQL = sSQL & " AND   NRO_REG = " & Str(m_NRO_REG)
+                        sSQL = sSQL & " AND   DATA_LAV = #" & Format(CDate(m_DATA_LAV), "MM/dd/yyyy") & "#"
+                        sSQL = sSQL & " AND   DIPENDENTE = " & T2DB(m_DIPENDENTE)
+                        If m_TIPO_LAV <> "" Then sSQL = sSQL & " AND   TIPO_LAV = " & T2DB(m_TIPO_LAV)
+                        DbAgg(sSQL, 5)
+                    End If
 
 
 
-                DbTrCommit(2)
-                DbTrCommit(5)
+                    DbTrCommit(2)
+                    DbTrCommit(5)
+                Catch ex As Exception
+                    ' nothing of a failed entry stays pending: both transactions are rolled back
+                    DbTrRollback(2)
+                    DbTrRollback(5)
+                    Throw
+                End Try
 
             End If
         Next

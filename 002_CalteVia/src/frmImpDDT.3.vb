@@ -436,7 +436,7 @@ Partial Public Class frmImpDDT
                         If drDDT("CodBarreMETEL") <> "" Then
                             sCodBar = drDDT("CodBarreMETEL")
                         Else
-                            sCodBar = drDDT("CodBarreMETEL")
+                            sCodBar = drDDT("CodBarreART")
                         End If
                         ' COD_BARRE receives the value CalCodBarSt writes back into sCodBarEy, and
                         ' COD_BARRE_ST receives its return value.

@@ -1068,7 +1068,7 @@ Partial Public Class frmImpDDT
 
             ' Looks up the automatic revenue account (CONT_AUT 'RIC', TIPO_CONTO 'R'). It is used
             ' only when exactly one such account exists.
-            If xs_Marca <> "" Or xs_Articolo <> "" And Art_Conto = "" Then
+            If (xs_Marca <> "" Or xs_Articolo <> "") And Art_Conto = "" Then
                 sSQL = "SELECT * " &
                         "FROM TAB_PIANO_CONTI "
                 sSQL = sSQL & " WHERE CONT_AUT = " & T2DB("RIC")

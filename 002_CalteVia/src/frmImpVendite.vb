@@ -102,7 +102,12 @@ Public Class frmImpVendite
         Call ReplaceSpecialChars(spFile)
         Dim stream As New System.IO.FileStream(spFile, System.IO.FileMode.Open, IO.FileAccess.Read)
         '
-        ws1Xml.Load(stream)
+        ' the file is closed once read, also when it is not valid XML
+        Try
+            ws1Xml.Load(stream)
+        Finally
+            stream.Close()
+        End Try
         Dim xXvw As Xml.XmlNode = ws1Xml.Item("dataroot")
         ' Takes RIGA elements anywhere in the document. A RIGA that lacks any of the children read
         ' below makes Item return Nothing, and the .InnerText access throws.
@@ -126,7 +131,6 @@ Public Class frmImpVendite
             qtaStr = TP2N(xXrc.Item("QTA").InnerText, 2)
             dtVen.Rows.Add(dataStr, marcaStr, descMarcaStr, articoloStr, descArticoloStr, unmisStr, qtaStr)
         Next
-        stream.Close()
         dtVenR.Rows.Clear()
         dtVenR.Columns.Clear()
         ' The Rows.Add calls below pass values by position, so this column order must match the
@@ -689,117 +693,127 @@ Public Class frmImpVendite
         If dtAdo.Rows.Count = 0 Then
             xNumInt = 0
             xMovimento = 0
+            ' without the invoice header nothing is written
+            dtAdo.Dispose()
+            MsgBox("Fattura " & txtAnnoFatt.Text & "/" & txtNumFatt.Text & " non trovata")
+            Exit Sub
         Else
             xNumInt = dbN2N(dtAdo, 0, "NRO_INT")
             xMovimento = DBT2T(dtAdo, 0, "MOVIMENTO")
+            '
+            ' Inizio le transazioni
+            '
+            Call DbTrIni(2)
             ' Every existing line of this invoice is deleted first, so an import replaces the
-            ' invoice's lines instead of adding to them. The delete runs before DbTrIni.
+            ' invoice's lines instead of adding to them. The delete runs inside the transaction.
             sSQL = "DELETE FROM FVENDD WHERE ANNO = " & T2DB(txtAnnoFatt.Text)
             sSQL = sSQL & " AND NRO_INT = " & xNumInt.ToString
             Call DbAgg(sSQL, 2)
         End If
         dtAdo.Dispose()
-        '
-        ' Inizio le transazioni
-        '
-        Call DbTrIni(2)
         jj = 0
         xIdRiga = 0
         ' Only selected rows with a nonzero quantity are written. RIGA is numbered 1, 2, … in grid
         ' order, counting written rows only.
-        For ii = 0 To dtVenR.Rows.Count - 1
-            If dtVenR.Rows(ii).Item("Sel") = True And dtVenR.Rows(ii).Item("Qta") <> 0 Then
-                jj = jj + 1
-                xIdRiga = IncrNumAdo("****IDRIGA")
-                '
-                ' Inserisco la "rgiga" di vendita sulla Fattura
-                '
-                sSQL = "INSERT INTO FVENDD (ANNO, NRO_INT, RIGA, IDRIGA, NRO_REG, MOVIMENTO, CLIENTE, MARCA, ARTICOLO, MAGAZ, UN_MIS, QTA, "
-                sSQL = sSQL & " PREZZO,  PREZZO_UNIT_SC, NDEC, SCONTO, SCONTO2, SCONTO3, COD_IVA, DESCRI, "
-                sSQL = sSQL & " TIPO, NETTO, ANNO_BOL, NRO_BOL, IDRIGA_BOL)  "
-                sSQL = sSQL & " VALUES (  "
-                sSQL = sSQL & T2DB(txtAnnoFatt.Text) & ", "
-                sSQL = sSQL & xNumInt.ToString & ", "
-                sSQL = sSQL & jj & ", "
-                sSQL = sSQL & xIdRiga.ToString & ", "
-                sSQL = sSQL & CLng(Val(txtNumFatt.Text)).ToString & " , "
-                sSQL = sSQL & T2DB(xMovimento) & ", "
-                sSQL = sSQL & nCliente.ToString & ", "
-                sSQL = sSQL & T2DB(dtVenR.Rows(ii).Item("Marca")) & ", "
-                sSQL = sSQL & T2DB(dtVenR.Rows(ii).Item("Articolo")) & ", "
-                ' The warehouse is always written as "00".
-                sSQL = sSQL & T2DB("00") & ", "
-                sSQL = sSQL & T2DB(dtVenR.Rows(ii).Item("UnMisDDT")) & ", "
-                xQta = dtVenR.Rows(ii).Item("Qta")
-                ' Quantity is stored as an absolute value, so a return of -3 is written as 3.
-                If xQta < 0 Then xQta = xQta * -1
-                xDec = ControllaDecimali(xQta)
-                sSQL = sSQL & N2DB(xQta, xDec) & ", "
-                xPrezzo = dtVenR.Rows(ii).Item("PrezzoDDT")
-                xDec = ControllaDecimali(xPrezzo)
-                ' Price decimals are at least 2. The same count rounds PREZZO_UNIT_SC and is
-                ' stored in NDEC.
-                If Val(xDec) < 2 Then xDec = "2"
-                sSQL = sSQL & N2DB(xPrezzo, xDec) & ", "
-                sSQL = sSQL & N2DB(dtVenR.Rows(ii).Item("PrSconDDT"), xDec) & ", "
-                sSQL = sSQL & T2DB(xDec) & ", "
-                sSQL = sSQL & N2DB(dtVenR.Rows(ii).Item("Sc1DDT"), "2") & ", "
-                sSQL = sSQL & N2DB(dtVenR.Rows(ii).Item("Sc2DDT"), "2") & ", "
-                sSQL = sSQL & N2DB(dtVenR.Rows(ii).Item("Sc3DDT"), "2") & ", "
-                sSQL = sSQL & T2DB(dtVenR.Rows(ii).Item("CodIvaDDT")) & ", "
-                sSQL = sSQL & T2DB(dtVenR.Rows(ii).Item("DescArticolo")) & ", "
-                sSQL = sSQL & T2DB("V") & ", "
-                '
-                xNetto = dbN2N(dtVenR, ii, "NettoVEND")
-                ' Net is also written as an absolute value, with 2 decimals.
-                If xNetto < 0 Then xNetto = xNetto * -1
-                sSQL = sSQL & N2DB(xNetto, "2") & ", "
-                '
-                sSQL = sSQL & T2DB(dtVenR.Rows(ii).Item("AnnoDDT")) & ", "
-                sSQL = sSQL & N2DB(dtVenR.Rows(ii).Item("NroRegDDT"), "0") & ", "
-                sSQL = sSQL & N2DB(dtVenR.Rows(ii).Item("IdRigaDDT"), "0") & ") "
-                Call DbAgg(sSQL, 2)
-                '
-                ' Inserisco la relazione Vendita/Fattura
-                '
-                sSQL = "INSERT INTO BOLLED_FVENDD ( ANNO, NRO_REG, IDRIGA, ANNO_FATT, NRO_INT_FATT, IDRIGA_FATT, QTA, QTA_FATT ) VALUES ( "
-                sSQL = sSQL & T2DB(dtVenR.Rows(ii).Item("AnnoDDT")) & ", "
-                sSQL = sSQL & N2DB(dtVenR.Rows(ii).Item("NroRegDDT"), "0") & ", "
-                sSQL = sSQL & N2DB(dtVenR.Rows(ii).Item("IdRigaDDT"), "0") & ", "
-                sSQL = sSQL & T2DB(txtAnnoFatt.Text) & ", "
-                sSQL = sSQL & xNumInt.ToString & ", "
-                sSQL = sSQL & xIdRiga.ToString & ", "
-                xQta = dtVenR.Rows(ii).Item("QtaDDT")
-                xDec = ControllaDecimali(xQta)
-                sSQL = sSQL & N2DB(xQta, xDec) & ", "
-                xQta = dtVenR.Rows(ii).Item("Qta")
-                xDec = ControllaDecimali(xQta)
-                sSQL = sSQL & N2DB(xQta, xDec) & ") "
-                Call DbAgg(sSQL, 2)
-                '
-                ' Aggiorno la quantita' nel progressivo del doc. acquisto
-                '
-                sSQL = "SELECT SUM (QTA_FATT)  AS QTAFATT FROM BOLLED_FVENDD "
-                sSQL = sSQL & " WHERE ANNO  = " & T2DB(dtVenR.Rows(ii).Item("AnnoDDT"))
-                sSQL = sSQL & " AND   NRO_REG  = " & dtVenR.Rows(ii).Item("NroRegDDT")
-                sSQL = sSQL & " AND   IDRIGA  = " & dtVenR.Rows(ii).Item("IdRigaDDT")
-                Call CreaRsAdo(sSQL, 2, False)
-                xQta = dbN2N(dtAdo, 0, "QTAFATT")
-                xDec = ControllaDecimali(xQta)
-                dtAdo.Dispose()
-                '
-                ' Aggiorno la quantita' vendita/resso portata in acquisto nel doc. vendita
-                '
-                sSQL = "UPDATE BOLLED SET QTA_VEND = " & N2DB(xQta, xDec)
-                sSQL = sSQL & " WHERE ANNO  = " & T2DB(dtVenR.Rows(ii).Item("AnnoDDT"))
-                sSQL = sSQL & " AND   NRO_REG  = " & dtVenR.Rows(ii).Item("NroRegDDT")
-                sSQL = sSQL & " AND   IDRIGA  = " & dtVenR.Rows(ii).Item("IdRigaDDT")
-                Call DbAgg(sSQL, 2)
-            End If
-        Next
-        ' The commit comes after all lines are written, so a failure partway through leaves
-        ' nothing committed by this call.
-        Call DbTrCommit(2)
+        Try
+            For ii = 0 To dtVenR.Rows.Count - 1
+                If dtVenR.Rows(ii).Item("Sel") = True And dtVenR.Rows(ii).Item("Qta") <> 0 Then
+                    jj = jj + 1
+                    xIdRiga = IncrNumAdo("****IDRIGA")
+                    '
+                    ' Inserisco la "rgiga" di vendita sulla Fattura
+                    '
+                    sSQL = "INSERT INTO FVENDD (ANNO, NRO_INT, RIGA, IDRIGA, NRO_REG, MOVIMENTO, CLIENTE, MARCA, ARTICOLO, MAGAZ, UN_MIS, QTA, "
+                    sSQL = sSQL & " PREZZO,  PREZZO_UNIT_SC, NDEC, SCONTO, SCONTO2, SCONTO3, COD_IVA, DESCRI, "
+                    sSQL = sSQL & " TIPO, NETTO, ANNO_BOL, NRO_BOL, IDRIGA_BOL)  "
+                    sSQL = sSQL & " VALUES (  "
+                    sSQL = sSQL & T2DB(txtAnnoFatt.Text) & ", "
+                    sSQL = sSQL & xNumInt.ToString & ", "
+                    sSQL = sSQL & jj & ", "
+                    sSQL = sSQL & xIdRiga.ToString & ", "
+                    sSQL = sSQL & CLng(Val(txtNumFatt.Text)).ToString & " , "
+                    sSQL = sSQL & T2DB(xMovimento) & ", "
+                    sSQL = sSQL & nCliente.ToString & ", "
+                    sSQL = sSQL & T2DB(dtVenR.Rows(ii).Item("Marca")) & ", "
+                    sSQL = sSQL & T2DB(dtVenR.Rows(ii).Item("Articolo")) & ", "
+                    ' The warehouse is always written as "00".
+                    sSQL = sSQL & T2DB("00") & ", "
+                    sSQL = sSQL & T2DB(dtVenR.Rows(ii).Item("UnMisDDT")) & ", "
+                    xQta = dtVenR.Rows(ii).Item("Qta")
+                    ' Quantity is stored as an absolute value, so a return of -3 is written as 3.
+                    If xQta < 0 Then xQta = xQta * -1
+                    xDec = ControllaDecimali(xQta)
+                    sSQL = sSQL & N2DB(xQta, xDec) & ", "
+                    xPrezzo = dtVenR.Rows(ii).Item("PrezzoDDT")
+                    xDec = ControllaDecimali(xPrezzo)
+                    ' Price decimals are at least 2. The same count rounds PREZZO_UNIT_SC and is
+                    ' stored in NDEC.
+                    If Val(xDec) < 2 Then xDec = "2"
+                    sSQL = sSQL & N2DB(xPrezzo, xDec) & ", "
+                    sSQL = sSQL & N2DB(dtVenR.Rows(ii).Item("PrSconDDT"), xDec) & ", "
+                    sSQL = sSQL & T2DB(xDec) & ", "
+                    sSQL = sSQL & N2DB(dtVenR.Rows(ii).Item("Sc1DDT"), "2") & ", "
+                    sSQL = sSQL & N2DB(dtVenR.Rows(ii).Item("Sc2DDT"), "2") & ", "
+                    sSQL = sSQL & N2DB(dtVenR.Rows(ii).Item("Sc3DDT"), "2") & ", "
+                    sSQL = sSQL & T2DB(dtVenR.Rows(ii).Item("CodIvaDDT")) & ", "
+                    sSQL = sSQL & T2DB(dtVenR.Rows(ii).Item("DescArticolo")) & ", "
+                    sSQL = sSQL & T2DB("V") & ", "
+                    '
+                    xNetto = dbN2N(dtVenR, ii, "NettoVEND")
+                    ' Net is also written as an absolute value, with 2 decimals.
+                    If xNetto < 0 Then xNetto = xNetto * -1
+                    sSQL = sSQL & N2DB(xNetto, "2") & ", "
+                    '
+                    sSQL = sSQL & T2DB(dtVenR.Rows(ii).Item("AnnoDDT")) & ", "
+                    sSQL = sSQL & N2DB(dtVenR.Rows(ii).Item("NroRegDDT"), "0") & ", "
+                    sSQL = sSQL & N2DB(dtVenR.Rows(ii).Item("IdRigaDDT"), "0") & ") "
+                    Call DbAgg(sSQL, 2)
+                    '
+                    ' Inserisco la relazione Vendita/Fattura
+                    '
+                    sSQL = "INSERT INTO BOLLED_FVENDD ( ANNO, NRO_REG, IDRIGA, ANNO_FATT, NRO_INT_FATT, IDRIGA_FATT, QTA, QTA_FATT ) VALUES ( "
+                    sSQL = sSQL & T2DB(dtVenR.Rows(ii).Item("AnnoDDT")) & ", "
+                    sSQL = sSQL & N2DB(dtVenR.Rows(ii).Item("NroRegDDT"), "0") & ", "
+                    sSQL = sSQL & N2DB(dtVenR.Rows(ii).Item("IdRigaDDT"), "0") & ", "
+                    sSQL = sSQL & T2DB(txtAnnoFatt.Text) & ", "
+                    sSQL = sSQL & xNumInt.ToString & ", "
+                    sSQL = sSQL & xIdRiga.ToString & ", "
+                    xQta = dtVenR.Rows(ii).Item("QtaDDT")
+                    xDec = ControllaDecimali(xQta)
+                    sSQL = sSQL & N2DB(xQta, xDec) & ", "
+                    xQta = dtVenR.Rows(ii).Item("Qta")
+                    xDec = ControllaDecimali(xQta)
+                    sSQL = sSQL & N2DB(xQta, xDec) & ") "
+                    Call DbAgg(sSQL, 2)
+                    '
+                    ' Aggiorno la quantita' nel progressivo del doc. acquisto
+                    '
+                    sSQL = "SELECT SUM (QTA_FATT)  AS QTAFATT FROM BOLLED_FVENDD "
+                    sSQL = sSQL & " WHERE ANNO  = " & T2DB(dtVenR.Rows(ii).Item("AnnoDDT"))
+                    sSQL = sSQL & " AND   NRO_REG  = " & dtVenR.Rows(ii).Item("NroRegDDT")
+                    sSQL = sSQL & " AND   IDRIGA  = " & dtVenR.Rows(ii).Item("IdRigaDDT")
+                    Call CreaRsAdo(sSQL, 2, False)
+                    xQta = dbN2N(dtAdo, 0, "QTAFATT")
+                    xDec = ControllaDecimali(xQta)
+                    dtAdo.Dispose()
+                    '
+                    ' Aggiorno la quantita' vendita/resso portata in acquisto nel doc. vendita
+                    '
+                    sSQL = "UPDATE BOLLED SET QTA_VEND = " & N2DB(xQta, xDec)
+                    sSQL = sSQL & " WHERE ANNO  = " & T2DB(dtVenR.Rows(ii).Item("AnnoDDT"))
+                    sSQL = sSQL & " AND   NRO_REG  = " & dtVenR.Rows(ii).Item("NroRegDDT")
+                    sSQL = sSQL & " AND   IDRIGA  = " & dtVenR.Rows(ii).Item("IdRigaDDT")
+                    Call DbAgg(sSQL, 2)
+                End If
+            Next
+            ' The commit comes after all lines are written, so a failure partway through leaves
+            ' nothing committed by this call.
+            Call DbTrCommit(2)
+        Catch ex As Exception
+            ' a failure leaves the invoice as it was: delete and lines written are rolled back
+            Call DbTrRollback(2)
+            Throw
+        End Try
         MsgBox("Import terminato")
     End Sub
 
@@ -807,6 +821,8 @@ Public Class frmImpVendite
     ''' Any cell content click, including on the Sel checkbox, recomputes the selected total.
     ''' </summary>
     Private Sub dgVen_CellContentClick(sender As Object, e As DataGridViewCellEventArgs) Handles dgVen.CellContentClick
+        ' the click on Sel is committed to the table first, so the total counts it
+        dgVen.CommitEdit(DataGridViewDataErrorContexts.Commit)
         dgVen.Refresh()
         Call CalcolaTotRigheSel()
     End Sub
@@ -905,7 +921,9 @@ Public Class frmImpVendite
         Try
             FileCopy(spNomeFile, sNomeXlsTemp)
         Catch ex As Exception
+            ' without the copy the original stays as it is
             MessageBox.Show(ex.Message)
+            Exit Sub
         End Try
         '
         Kill(spNomeFile)

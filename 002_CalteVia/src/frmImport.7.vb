@@ -61,7 +61,12 @@ Partial Public Class FrmImport
             ' "Prep 0 di 2" through "Prep 2 di 2".
             cmdVerifDescArt.Text = "Prep " & iInd.ToString() & " di " & (sNomeFile_DttvXML.Count - 1).ToString()
             Dim fs As New FileStream(sNomeFile_DttvXML(iInd), FileMode.Open, FileAccess.Read)
-            XMLdoc.Load(fs)
+            ' the file is closed once read, also when it is not valid XML
+            Try
+                XMLdoc.Load(fs)
+            Finally
+                fs.Close()
+            End Try
             RigaNodelist = XMLdoc.GetElementsByTagName("RIGA")
 
             For Each rigaNode In RigaNodelist
@@ -99,7 +104,6 @@ Partial Public Class FrmImport
                     sMdlART(iUpd) = sMdlART1
                 End If
             Next
-            fs.Close()
         Next
 
         ssql = "SELECT * FROM ARTICOLI" & _
@@ -196,7 +200,7 @@ Partial Public Class FrmImport
                 iInd = InStr(iInd + 1, sRiga, "&")
                 If iInd > 0 Then
                     spStringa = "&amp;"
-                    If Len(sRiga) >= iInd + 5 Then
+                    If Len(sRiga) >= iInd + 4 Then
                         If Mid(sRiga, iInd, 5) <> "&amp;" Then
                             sRiga = Mid(sRiga, 1, iInd - 1) & spStringa & Mid(sRiga, iInd + 1)
                         End If
@@ -516,6 +520,9 @@ Partial Public Class FrmImport
                 jData.Add("fileModel", spPivaForn)
 
                 dResp = fChiamaAPI(sAPIurlServizio & "/" & sAPImetodoUpload, sToken, jData)
+                ' a failed call (an expired token, say) returns an empty object: the token is
+                ' dropped, so the next call authenticates again
+                If dResp.Count = 0 Then sToken = ""
 
                 string_base64 = CStr(dResp.SelectToken("fileContent"))
                 ' con la risposta vuota di una chiamata fallita il nome resta "", non Nothing

@@ -51,6 +51,8 @@ Public Class frmSyncrTab
                 End If
             Next
         End If
+        ' the destination is released at the end of each copy
+        AdoDbTO.Close()
 
 
         ' With no table checked, bCopiaTerminata stays False, and the run is reported as ended
@@ -75,7 +77,8 @@ Public Class frmSyncrTab
         Dim mycommand As OleDb.OleDbCommand
 
         ' The table is dropped first because SELECT INTO creates the destination table and cannot
-        ' target an existing one. Any error is rethrown to the caller.
+        ' target an existing one. A table not yet in the destination cannot be dropped, and the
+        ' copy goes on; a failed copy is rolled back, logged and returns False.
         sSQL = "DROP TABLE " & psNomeTabella
         ' Each statement runs in its own transaction and is committed at once, so the drop is
         ' already committed when the copy starts.
@@ -90,7 +93,8 @@ Public Class frmSyncrTab
             TrDbTO.Commit()
             TrDbTO.Dispose()
         Catch ex As Exception
-            Throw ex
+            TrDbTO.Rollback()
+            ScriviLOG("DROP NON ESEGUITO: " & ex.Message, "4")
         End Try
         ' Single quotes in the source path are doubled because the path sits in a quoted IN
         ' literal, e.g. C:\l'archivio\A.MDB becomes 'C:\l''archivio\A.MDB'.
@@ -107,7 +111,9 @@ Public Class frmSyncrTab
             TrDbTO.Commit()
             TrDbTO.Dispose()
         Catch ex As Exception
-            Throw ex
+            TrDbTO.Rollback()
+            ScriviLOG("ERRORE COPIA " & psNomeTabella & ": " & ex.Message, "4")
+            Return False
         End Try
 
         CopiaTabella = True
