@@ -19,6 +19,7 @@ Public Class TestAltreMaschere
                        "INSERT INTO ARTICOLI (MARCA, ARTICOLO, MAGAZZINO, DESC_ART, ULT_COSTOA) VALUES (""ABC"", ""C"", ""00"", ""Art C"", 1)",
                        "INSERT INTO ARTICOLI (MARCA, ARTICOLO, MAGAZZINO, DESC_ART, ULT_COSTOA) VALUES (""ABC"", ""D"", ""00"", ""Art D"", 1)",
                        "INSERT INTO ARTICOLI (MARCA, ARTICOLO, MAGAZZINO, DESC_ART, ULT_COSTOA) VALUES (""ABC"", ""E"", ""00"", ""Art E"", 1)",
+                       "INSERT INTO ARTICOLI (MARCA, ARTICOLO, MAGAZZINO, DESC_ART, ULT_COSTOA) VALUES (""ABC"", ""F"", ""00"", ""Art F"", 1)",
                        "INSERT INTO BOLLET (ANNO, NRO_REG, CLIENTE, DATA_REG) VALUES (""2026"", 1, 30, " & d("01/11/2026") & ")",
                        "INSERT INTO BOLLED (ANNO, NRO_REG, IDRIGA, MAGAZ, MARCA, ARTICOLO, UN_MIS, QTA, QTA_VEND) VALUES (""2026"", 1, 1, ""00"", ""ABC"", ""A"", ""NR"", 10, 10)",
                        "INSERT INTO BOLLED (ANNO, NRO_REG, IDRIGA, MAGAZ, MARCA, ARTICOLO, UN_MIS, QTA, QTA_VEND) VALUES (""2026"", 1, 2, ""00"", ""ABC"", ""B"", ""NR"", 5, 0)",
@@ -29,6 +30,7 @@ Public Class TestAltreMaschere
                        "INSERT INTO FVENDD (ANNO, NRO_INT, RIGA, MAGAZ, MARCA, ARTICOLO, QTA) VALUES (""2026"", 1, 3, ""00"", ""ABC"", ""E"", 3)",
                        "INSERT INTO FVENDT (ANNO, NRO_INT, NRO_REG, MOVIMENTO, CLIENTE, NRO_DOC, DATA_REG, DATA_DOC) VALUES (""2026"", 2, 2, ""VT01"", 30, ""N1"", " & d("20/11/2026") & ", " & d("20/11/2026") & ")",
                        "INSERT INTO FVENDD (ANNO, NRO_INT, RIGA, MAGAZ, MARCA, ARTICOLO, QTA) VALUES (""2026"", 2, 1, ""00"", ""ABC"", ""A"", 2)",
+                       "INSERT INTO FVENDD (ANNO, NRO_INT, RIGA, MAGAZ, MARCA, ARTICOLO, QTA) VALUES (""2026"", 2, 2, ""00"", ""ABC"", ""F"", 1)",
                        "INSERT INTO FVENDT (ANNO, NRO_INT, NRO_REG, MOVIMENTO, CLIENTE, NRO_DOC, DATA_REG, DATA_DOC) VALUES (""2025"", 3, 1, ""VF01"", 31, ""F9"", " & d("10/10/2025") & ", " & d("10/10/2025") & ")",
                        "INSERT INTO FVENDD (ANNO, NRO_INT, RIGA, MAGAZ, MARCA, ARTICOLO, QTA) VALUES (""2025"", 3, 1, ""00"", ""ABC"", ""B"", 1)",
                        "INSERT INTO ANAG_DIP (MATRICOLA, NOME, UNITA_MIS) VALUES (""D01"", ""MARIO"", ""HH"")")
@@ -98,11 +100,12 @@ Public Class TestAltreMaschere
             f.cmbCliente.SelectedIndex = f.cmbCliente.Items.IndexOf("ROSSI SRL")
             f.cmdRicalcola.PerformClick()
             Dim dt As DataTable = CType(f.dgVen.DataSource, DataTable)
-            ' D ed E, fatturati e non consegnati dopo l'ultimo consegnato, si aggiungono con "* "
-            Assert.AreEqual({"A", "B", "C", "D", "E"}, Valori(dt, "ARTICOLO"))
-            Assert.AreEqual({"4", "0", "0", "2", "3"}, Valori(dt, "QtaFatt"))
-            Assert.AreEqual({"6", "5", "4", "0", "0"}, Valori(dt, "QtaRes"))
-            Assert.AreEqual("* Art E", dt.Rows(4)("DESC_ART"))
+            ' D ed E, fatturati e non consegnati dopo l'ultimo consegnato, si aggiungono con "* ", e F,
+            ' solo accreditato dopo l'ultima riga, con "** "
+            Assert.AreEqual({"A", "B", "C", "D", "E", "F"}, Valori(dt, "ARTICOLO"))
+            Assert.AreEqual({"4", "0", "0", "2", "3", "-1"}, Valori(dt, "QtaFatt"))
+            Assert.AreEqual({"6", "5", "4", "0", "0", "0"}, Valori(dt, "QtaRes"))
+            Assert.AreEqual({"* Art E", "** Art F"}, Valori(dt, "DESC_ART").Skip(4).ToArray())
             Assert.AreEqual("31,00", f.txtTotValore.Text)
             ' al giorno prima della fattura non risulta nulla di fatturato
             f.txtDataA.Value = New Date(2026, 11, 5)
@@ -130,8 +133,8 @@ Public Class TestAltreMaschere
             f.cmbCliente.SelectedIndex = f.cmbCliente.Items.IndexOf("ROSSI SRL")
             f.Button1.PerformClick()
             Dim dt As DataTable = CType(f.GrVend.DataSource, DataTable)
-            Assert.AreEqual({"30", "30", "30", "30"}, Valori(dt, "CodCli"))
-            Assert.AreEqual({"ROSSI SRL|2026|F1|10/11/2026|ABC|A|Art A", "ROSSI SRL|2026|F1|10/11/2026|ABC|D|Art D", "ROSSI SRL|2026|F1|10/11/2026|ABC|E|Art E", "ROSSI SRL|2026|N1|20/11/2026|ABC|A|Art A"},
+            Assert.AreEqual({"30", "30", "30", "30", "30"}, Valori(dt, "CodCli"))
+            Assert.AreEqual({"ROSSI SRL|2026|F1|10/11/2026|ABC|A|Art A", "ROSSI SRL|2026|F1|10/11/2026|ABC|D|Art D", "ROSSI SRL|2026|F1|10/11/2026|ABC|E|Art E", "ROSSI SRL|2026|N1|20/11/2026|ABC|A|Art A", "ROSSI SRL|2026|N1|20/11/2026|ABC|F|Art F"},
                             dt.AsEnumerable().Select(Function(r) String.Join("|", r("Cliente"), r("Anno"), r("N.Doc"), CDate(r("Dt.Doc")).ToString("dd/MM/yyyy"), r("Marca"), r("Articolo"), r("Descrizione"))).OrderBy(Function(s) s).ToArray())
             ' solo i documenti fino al giorno scelto
             f.txtDataA.Value = New Date(2026, 11, 15)

@@ -167,27 +167,29 @@ Public Class FrmVerificaConsegnato
         FineVen = False
         FineFatt = False
         m = 0
-        While Not (FineVen Or FineFatt)
+        ' As above, until both lists are used up: credits left after the last row are appended
+        ' like those between rows.
+        While Not (FineVen And FineFatt)
             If i >= dtVen.Rows.Count Then FineVen = True
             If j >= valvaNor.Globale.dtAdo.Rows.Count Then FineFatt = True
-            If FineVen Then
-                j = j + 1       'consuma fatture senza bolle
+            If FineVen And FineFatt Then
+                ' both lists used up: the loop ends
             ElseIf FineFatt Then
                 i = i + 1
 
-            ElseIf Trim(DBT2T(dtVen, i, "MARCA")) = Trim(DBT2T(valvaNor.Globale.dtAdo, j, "MARCA")) And Trim(DBT2T(dtVen, i, "ARTICOLO")) = Trim(DBT2T(valvaNor.Globale.dtAdo, j, "ARTICOLO")) Then
+            ElseIf Not FineVen AndAlso (Trim(DBT2T(dtVen, i, "MARCA")) = Trim(DBT2T(valvaNor.Globale.dtAdo, j, "MARCA")) And Trim(DBT2T(dtVen, i, "ARTICOLO")) = Trim(DBT2T(valvaNor.Globale.dtAdo, j, "ARTICOLO"))) Then
                 ' Credited quantity reduces the invoiced one, for example 7 invoiced and 2
                 ' credited gives 5.
                 dtVen.Rows(i)("QtaFatt") = dbN2N(dtVen, i, "QtaFatt") - dbN2N(valvaNor.Globale.dtAdo, j, "QtaFatt")
                 dtVen.Rows(i)("QtaRes") = dbN2N(dtVen, i, "QtaCons") - dbN2N(dtVen, i, "QtaFatt")
                 i = i + 1
                 j = j + 1
-            ElseIf Trim(DBT2T(dtVen, i, "MARCA")) = Trim(DBT2T(valvaNor.Globale.dtAdo, j, "MARCA")) And Trim(DBT2T(dtVen, i, "ARTICOLO")) < Trim(DBT2T(valvaNor.Globale.dtAdo, j, "ARTICOLO")) _
-            Or Trim(DBT2T(dtVen, i, "MARCA")) < Trim(DBT2T(valvaNor.Globale.dtAdo, j, "MARCA")) Then
+            ElseIf Not FineVen AndAlso (Trim(DBT2T(dtVen, i, "MARCA")) = Trim(DBT2T(valvaNor.Globale.dtAdo, j, "MARCA")) And Trim(DBT2T(dtVen, i, "ARTICOLO")) < Trim(DBT2T(valvaNor.Globale.dtAdo, j, "ARTICOLO")) _
+            Or Trim(DBT2T(dtVen, i, "MARCA")) < Trim(DBT2T(valvaNor.Globale.dtAdo, j, "MARCA"))) Then
                 ' Delivered articles with no credit keep the values from the first pass.
                 i = i + 1
-            ElseIf Trim(DBT2T(dtVen, i, "MARCA")) = Trim(DBT2T(valvaNor.Globale.dtAdo, j, "MARCA")) And Trim(DBT2T(dtVen, i, "ARTICOLO")) > Trim(DBT2T(valvaNor.Globale.dtAdo, j, "ARTICOLO")) _
-            Or Trim(DBT2T(dtVen, i, "MARCA")) > Trim(DBT2T(valvaNor.Globale.dtAdo, j, "MARCA")) Then
+            ElseIf FineVen OrElse (Trim(DBT2T(dtVen, i, "MARCA")) = Trim(DBT2T(valvaNor.Globale.dtAdo, j, "MARCA")) And Trim(DBT2T(dtVen, i, "ARTICOLO")) > Trim(DBT2T(valvaNor.Globale.dtAdo, j, "ARTICOLO")) _
+            Or Trim(DBT2T(dtVen, i, "MARCA")) > Trim(DBT2T(valvaNor.Globale.dtAdo, j, "MARCA"))) Then
                 m = m + 1
                 ' If a credit has no matching row, it is appended with a "** " prefix and a
                 ' negative QtaFatt.
