@@ -864,6 +864,12 @@ Public Module Globale
 
     End Function
     '       ******************************************************************************************************************************
+    '       testo cercato con LIKE nel filtro di un DataView (RowFilter): apici raddoppiati, *, %, [ e ]
+    '       tra parentesi quadre, così si cercano come testo (l'arte -> l''arte, 50% -> 50[%])
+    Public Function T2Filtro(ByVal Testo As String) As String
+        Return System.Text.RegularExpressions.Regex.Replace(If(Testo, "").Replace("'", "''"), "[\[\]*%]", "[$0]")
+    End Function
+    '       ******************************************************************************************************************************
     '       converte una stringa con un eventuale apice in maniera da poterla inserire in un campo varchar
     '       T2DB significa testo - data base
     '       funziona bene solo se si utilizza il Database SQLSERVER,. ACCESS

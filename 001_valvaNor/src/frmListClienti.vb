@@ -63,7 +63,7 @@ Public Class frmListClienti
         Dim dv As DataView = New DataView(dtClienti)
         ' Filters the rows already loaded, without querying again; quotes are doubled, so l'arte
         ' becomes l''arte, and *, %, [ and ] go in brackets, so 50% is searched as text.
-        dv.RowFilter = String.Format("RAG_SOC1 LIKE '%{0}%' OR RAG_SOC2 LIKE '%{0}%'", System.Text.RegularExpressions.Regex.Replace(Me.txtCerca.Text.Replace("'", "''"), "[\[\]*%]", "[$0]"))
+        dv.RowFilter = String.Format("RAG_SOC1 LIKE '%{0}%' OR RAG_SOC2 LIKE '%{0}%'", T2Filtro(Me.txtCerca.Text))
         DgClienti.DataSource = dv
     End Sub
 

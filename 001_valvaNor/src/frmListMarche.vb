@@ -101,7 +101,7 @@ Public Class frmListMarche
       Dim dv As New DataView(dtMarhe)
       ' Quotes are doubled for the RowFilter string literal, and *, %, [ and ] go in brackets so
       ' they are searched as text.
-      Dim sFiltro As String = System.Text.RegularExpressions.Regex.Replace(txtCerca.Text.Replace("'", "''"), "[\[\]*%]", "[$0]")
+      Dim sFiltro As String = T2Filtro(txtCerca.Text)
       ' Filters only the rows from the last query, whose column names depend on the active toggle.
       If ChkInt.Checked = True Then
         dv.RowFilter = String.Format("CODICE LIKE '%{0}%' OR DESCRIZIONE LIKE '%{0}%'", sFiltro)

@@ -147,7 +147,7 @@ Public Class frmListTab
             Else
                 ' Single quotes are doubled so the typed text cannot end the LIKE literal early, and
                 ' *, %, [ and ] go in brackets so they are searched as text.
-                ociera = New DataView(dtListTab, sColonnaSel & " LIKE '" & sGblChrLike & System.Text.RegularExpressions.Regex.Replace(Replace(txtCerca.Text, "'", "''"), "[\[\]*%]", "[$0]") & sGblChrLike & "' ", IIf(sTipoSort = "A", sColonnaSel & " Asc", sColonnaSel & " Desc"), DataViewRowState.CurrentRows)
+                ociera = New DataView(dtListTab, sColonnaSel & " LIKE '" & sGblChrLike & T2Filtro(txtCerca.Text) & sGblChrLike & "' ", IIf(sTipoSort = "A", sColonnaSel & " Asc", sColonnaSel & " Desc"), DataViewRowState.CurrentRows)
                 DgListTab.DataSource = ociera
             End If
         Else
