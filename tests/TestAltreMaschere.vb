@@ -171,7 +171,7 @@ Public Class TestAltreMaschere
 
     <Test>
     Public Sub LaListaMarcheFiltraEScegli()
-        Using f As New valvaNor.frmListMarche With {.sDescMarcacPass = ""}
+        Using f As New valvaNor.frmListMarche With {.sDescMarcaPass = ""}
             f.Show()
             Assert.AreEqual(2, f.DgMarche.Rows.Count)
             f.txtCerca.Text = "10% [p"

@@ -50,7 +50,7 @@ Public Class frmListClienti
 
     End Sub
 
-    Private Sub DgMarche_CellDoubleClick(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs) Handles DgClienti.CellDoubleClick
+    Private Sub DgClienti_CellDoubleClick(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs) Handles DgClienti.CellDoubleClick
         Call cmdOK_Click(sender, e)
     End Sub
 

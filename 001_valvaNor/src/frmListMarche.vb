@@ -1,7 +1,7 @@
 Public Class frmListMarche
 
-  Dim dtMarhe As New DataTable
-  Public sDescMarcacPass As String
+  Dim dtMarche As New DataTable
+  Public sDescMarcaPass As String
 
   Dim bCaricaForm As Boolean
 
@@ -9,7 +9,7 @@ Public Class frmListMarche
     ' Suppresses the TextChanged filter while the passed description is written into the search
     ' box; the query below already uses that text.
     bCaricaForm = True
-    txtCerca.Text = sDescMarcacPass
+    txtCerca.Text = sDescMarcaPass
     cmdCerca_Click(sender, e)
     bCaricaForm = False
   End Sub
@@ -52,9 +52,9 @@ Public Class frmListMarche
     gblMarcaSel = ""
     gblDescMarcaSel = ""
     'SE E' STATA PREMUTA UNA RIGA SELEZIONO LA MARCA PER IL PASSAGGIO IN MAGAZZINO
-    For Each oraw As DataGridViewRow In DgMarche.SelectedRows
-      gblMarcaSel = oraw.Cells(0).Value
-      gblDescMarcaSel = oraw.Cells(1).Value
+    For Each oRow As DataGridViewRow In DgMarche.SelectedRows
+      gblMarcaSel = oRow.Cells(0).Value
+      gblDescMarcaSel = oRow.Cells(1).Value
     Next
     Me.Close()
   End Sub
@@ -78,10 +78,10 @@ Public Class frmListMarche
       CreaRsAdo(sSQL, 4, False)
     End If
 
-    dtMarhe = dtAdo
+    dtMarche = dtAdo
     dtAdo.Dispose()
 
-    DgMarche.DataSource = dtMarhe
+    DgMarche.DataSource = dtMarche
     ' Columns are regenerated on each rebind, so read-only is set again every time.
     For Each oCol As DataGridViewColumn In DgMarche.Columns
       oCol.ReadOnly = True
@@ -98,7 +98,7 @@ Public Class frmListMarche
 
     If bCaricaForm = False Then
       'FILTRA IL DATAGRID
-      Dim dv As New DataView(dtMarhe)
+      Dim dv As New DataView(dtMarche)
       ' Quotes are doubled for the RowFilter string literal, and *, %, [ and ] go in brackets so
       ' they are searched as text.
       Dim sFiltro As String = T2Filtro(txtCerca.Text)

@@ -135,20 +135,20 @@ Public Class frmListTab
     End Sub
 
     Private Sub FaRicerca()
-        Dim ociera As DataView
+        Dim dvRicerca As DataView
         If sColonnaSel <> "" Then
             If sTipoColonnaSel = "N" Then
                 ' If a numeric column gets non-numeric text, the grid keeps its previous rows. The
                 ' number goes into the filter with a point, as Str writes it: 2,5 becomes 2.5.
                 If IsNumeric(txtCerca.Text) Then
-                    ociera = New DataView(dtListTab, sColonnaSel & " = " & Str(CDec(txtCerca.Text)), IIf(sTipoSort = "A", sColonnaSel & " Asc", sColonnaSel & " Desc"), DataViewRowState.CurrentRows)
-                    DgListTab.DataSource = ociera
+                    dvRicerca = New DataView(dtListTab, sColonnaSel & " = " & Str(CDec(txtCerca.Text)), IIf(sTipoSort = "A", sColonnaSel & " Asc", sColonnaSel & " Desc"), DataViewRowState.CurrentRows)
+                    DgListTab.DataSource = dvRicerca
                 End If
             Else
                 ' Single quotes are doubled so the typed text cannot end the LIKE literal early, and
                 ' *, %, [ and ] go in brackets so they are searched as text.
-                ociera = New DataView(dtListTab, sColonnaSel & " LIKE '" & sGblChrLike & T2Filtro(txtCerca.Text) & sGblChrLike & "' ", IIf(sTipoSort = "A", sColonnaSel & " Asc", sColonnaSel & " Desc"), DataViewRowState.CurrentRows)
-                DgListTab.DataSource = ociera
+                dvRicerca = New DataView(dtListTab, sColonnaSel & " LIKE '" & sGblChrLike & T2Filtro(txtCerca.Text) & sGblChrLike & "' ", IIf(sTipoSort = "A", sColonnaSel & " Asc", sColonnaSel & " Desc"), DataViewRowState.CurrentRows)
+                DgListTab.DataSource = dvRicerca
             End If
         Else
             DgListTab.DataSource = dtListTab
