@@ -8,7 +8,7 @@ Public Class fx31Mail
     ''' otherwise it logs the error, signs off and returns False, leaving the form open. A missing
     ''' recipient or attachment file is shown and returns False before anything is sent.
     ''' </summary>
-    Function SendEmail(spMailFrom As String, spMailTo As String, spMmailSubject As String, spMailText As String, spFileAttach As String) As Boolean
+    Function SendEmail(spMailFrom As String, spMailTo As String, spMailSubject As String, spMailText As String, spFileAttach As String) As Boolean
 
         On Error GoTo errMail
 
@@ -31,7 +31,7 @@ Public Class fx31Mail
             End If
         End If
 
-        ScriviLOG("MAPI - Crea la sessione ", "4")
+        ScriviLOG("MAPI - Crea la sessione ", LogMSG)
         With MAPISession1
             .DownLoadMail = False
             .LogonUI = True
@@ -41,13 +41,13 @@ Public Class fx31Mail
             '***Utilizza la sessione con i Messages
             MAPIMessages1.SessionID = .SessionID
         End With
-        ScriviLOG("MAPI - Crea il messaggio: From " & spMailFrom & " To " & spMailTo & " Obj " & spMmailSubject & " Txt " & spMailText & " Att " & spFileAttach, "4")
+        ScriviLOG("MAPI - Crea il messaggio: From " & spMailFrom & " To " & spMailTo & " Obj " & spMailSubject & " Txt " & spMailText & " Att " & spFileAttach, LogMSG)
         ' Compose relies on the SessionID copied from the session signed on above, so it must
         ' follow SignOn.
         With MAPIMessages1
             .Compose()
             .RecipAddress = spMailTo           '#INDIRIZZO DESTINATARIO
-            .MsgSubject = spMmailSubject       '#OGGETTO
+            .MsgSubject = spMailSubject       '#OGGETTO
             .MsgNoteText = spMailText          '#TESTO MESSAGGIO
             If Trim(spFileAttach) <> "" Then
                 .AttachmentPathName = spFileAttach     '#FILE DA ALLEGARE
@@ -56,18 +56,18 @@ Public Class fx31Mail
             ' goes.
             .Send(True)
         End With
-        ScriviLOG("MAPI - Invia messaggio ", "4")
+        ScriviLOG("MAPI - Invia messaggio ", LogMSG)
         MAPISession1.SignOff()
-        ScriviLOG("MAPI - Signoff ", "4")
+        ScriviLOG("MAPI - Signoff ", LogMSG)
         Close()
         Return True
 
 errMail:
-        ScriviLOG("MAPI - Errore nell'invio della mail " & Err.Number, "4")
-        ScriviLOG("MAPI - Descrizione: " & Err.Description, "4")
+        ScriviLOG("MAPI - Errore nell'invio della mail " & Err.Number, LogMSG)
+        ScriviLOG("MAPI - Descrizione: " & Err.Description, LogMSG)
         ' senza sessione aperta (SignOn fallito) non c'è nulla da chiudere
         If MAPISession1.SessionID <> 0 Then MAPISession1.SignOff()
-        ScriviLOG("MAPI - Signoff+ERR ", "4")
+        ScriviLOG("MAPI - Signoff+ERR ", LogMSG)
         Return False
 
     End Function
