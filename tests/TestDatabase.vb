@@ -87,7 +87,7 @@ Public Class TestDatabase
         Dim sFile As String = Path.Combine(oAmb.Cartella, "banche.xml")
         Assert.IsTrue(Globale.ExpTable2XML("2", "TAB_BAN_PAG", "SELECT * FROM TAB_BAN_PAG WHERE CODICE = ""X1""", sFile))
         oAmb.Esegui(2, "DELETE FROM TAB_BAN_PAG WHERE CODICE = ""X1""")
-        Globale._ImpTableFromXML("2", "TAB_BAN_PAG", sFile)
+        Globale.ImpTableFromXML("2", "TAB_BAN_PAG", sFile)
         Assert.AreEqual("1|X1|BANCA & C.", AmbienteProva.Sqlite3(oAmb.CartellaDati & "CONTAB01.MDB", "SELECT COUNT(*), CODICE, DESCRIZIONE FROM TAB_BAN_PAG WHERE CODICE = 'X1'"))
     End Sub
 

@@ -168,7 +168,6 @@ Public Module Globale
     '10/02/2016
     ' Restituisce True se il setup è andato a buon fine
     Public Function spMain(pStartupPath As String, pExecutablePath As String, Optional pNomeApp As String = "") As Boolean
-        Dim vInd As Integer
         Dim strSeparator(2) As Char
         strSeparator(0) = "#"
         strSeparator(1) = " "
@@ -184,10 +183,8 @@ Public Module Globale
         '' se mette un marcatore diventano 3
         '' se manda un'applicazione qualsiasi senza parametri e il nome del file il vettore e' 1
         sGblArguments = CommandSenzaDiez.Split(strSeparator)
-        Dim element As String
 
         Dim i As Integer
-        Dim j As Integer
         Dim arr As String()
         Dim count As Integer
         ' 
@@ -651,7 +648,7 @@ Public Module Globale
     End Function
     '
     Public Sub WriMyIni(ByVal sezione As String, ByVal Chiave As String, ByVal strImpo As String)
-        Dim vRet As Object = WritePrivateProfileString(sezione, Chiave, strImpo, GblFileINI)
+        WritePrivateProfileString(sezione, Chiave, strImpo, GblFileINI)
     End Sub
     '       ******************************************************************************************************************************
     'nuova per rendere uniformi TUTTE le procedure
@@ -1109,7 +1106,6 @@ Public Module Globale
     End Sub
     '       pValori: valori dei parametri posizionali (?) dell'SQL, nell'ordine
     Public Sub CreaRsAdo(ByVal PSql As String, ByVal pTipoDB As Byte, ByVal pContinua As Boolean, ByVal ParamArray pValori() As Object)
-        Dim mssg As String
         Dim DbDesc = "DBSEL"
         Try
             Dim comand As New OleDb.OleDbCommand()
@@ -1193,7 +1189,6 @@ Public Module Globale
     '       apre un Data set e un Data Table indipendente dalla connessione utilizzata
     '       Il Data set rsAdo2 ed il Data Table dtAdo2
     Public Sub CreaRsAdo2(ByVal PSql As String, ByVal pTipoDB As Byte)
-        Dim mssg As String
         Dim DbDesc = "DBSEL"
         Try
             Dim comand As New OleDb.OleDbCommand()
@@ -1259,7 +1254,6 @@ Public Module Globale
     '       apre un Data set e un Data Table indipendente dalla connessione utilizzata
     '       Il Data set rsAdo3 ed il Data Table dtAdo3
     Public Sub CreaRsAdo3(ByVal PSql As String, ByVal pTipoDB As Byte)
-        Dim mssg As String
         Dim DbDesc = "DBSEL"
         Try
             Dim comand As New OleDb.OleDbCommand()
@@ -1376,7 +1370,6 @@ Public Module Globale
     '       apre un Data set ed un Data Table indipendente dalla connessione utilizzata
     '       Il Data set rsAdoNUM ed il Data Table dtAdoNUM
     Public Sub CreaRsAdoNUM(ByVal PSql As String, ByVal pTipoDB As Byte)
-        Dim mssg As String
         Dim DbDesc = "DBSEL"
         Try
             Dim comand As New OleDb.OleDbCommand()
@@ -1435,7 +1428,6 @@ Public Module Globale
     '       apre un Data set ed un Data Table indipendente dalla connessione utilizzata
     '       Il Data set rsAdoTAB ed il Data Table dtAdoTAB
     Public Sub CreaRsAdoTAB(ByVal PSql As String, ByVal pTipoDB As Byte)
-        Dim mssg As String
         Dim DbDesc = "DBSEL"
         Try
             Dim comand As New OleDb.OleDbCommand()
@@ -1933,11 +1925,8 @@ Public Module Globale
     '       attenzione anche all'uso di StdError2LOG che intercetta gli errori in perenne memorizzazione
     '       formato della riga:  data-tempo testodellaRiga CRLF -> cariage return + Line Free
     '       spStatus potrebbe servire per catalogare gli errori in servizio e stmapa
-    Public Sub ScriviLOG(ByVal bb As String, Optional ByVal TipoMsg As String = LogMSG)
+    Public Sub ScriviLOG(ByVal sMessaggio As String, Optional ByVal TipoMsg As String = LogMSG)
         ' Se la prova non coincide con il livello implicito non stampo nulla
-        Dim livel As Double
-        livel = Val(sGblLivelloLog)
-
         If TipoMsg = "" Then
             TipoMsg = LogMSG
         End If
@@ -1955,7 +1944,7 @@ Public Module Globale
 
             System.IO.Directory.CreateDirectory(gblPathIniLOG) ' crea la cartella se non esiste
             Dim objWriter As New System.IO.StreamWriter(sFile, True) ' crea il file se non esiste
-            objWriter.WriteLine(sGblPrefissoFileLog2 & Microsoft.VisualBasic.Now & " " & bb)
+            objWriter.WriteLine(sGblPrefissoFileLog2 & Microsoft.VisualBasic.Now & " " & sMessaggio)
             objWriter.Close()
         End If
     End Sub
@@ -2018,14 +2007,10 @@ Public Module Globale
     End Function
     '       ******************************************************************************************************************************
     Public Function ExpTable2XML(ByVal sDb As String, ByVal sTabella As String, ByVal sTabellaSql As String, ByVal sNomeFileXml As String) As Boolean
-        Dim ccld As DataSet
-        Dim ccldtable As DataTable
-        Dim dMsg As String
 
         ScriviLOG("Esportazione della tabella: " & sTabella & " sul file: " & sNomeFileXml, LogMSG)
 
 
-        Dim Elemento As String
 
         If Dir(sNomeFileXml, FileAttribute.Normal) <> "" Then
             ScriviLOG("Il file XML esiste già, lo cancello", LogMSG)
@@ -2049,13 +2034,9 @@ Public Module Globale
     End Function
     '       ******************************************************************************************************************************
     Public Function ExpTableToCSV(ByVal sDb As String, ByVal sTabella As String, ByVal sTabellaSql As String, ByVal sNomeFileCsv As String) As Boolean
-        Dim ccld As DataSet
-        Dim ccldtable As DataTable
-        Dim dMsg As String
 
         ScriviLOG("Esportazione della tabella: " & sTabella & " sul file: " & sNomeFileCsv, LogMSG)
 
-        Dim Elemento As String
 
         If Dir(sNomeFileCsv, FileAttribute.Normal) <> "" Then
             ScriviLOG("Il file CSV esiste già, lo cancello", LogMSG)
@@ -2073,23 +2054,22 @@ Public Module Globale
         Return True
     End Function
     '       ******************************************************************************************************************************
-    Public Function _ImpTableFromXML(ByVal sDb As String, ByVal sTabella As String, ByVal sNomeFileXml As String) As String
+    Public Function ImpTableFromXML(ByVal sDb As String, ByVal sTabella As String, ByVal sNomeFileXml As String) As String
 
         dDbTrIni(2)
-        Dim CONN_STRING As String
         Dim SQL As String
         SQL = "SELECT * from " & sTabella
-        Dim DA_Clienti As New OleDb.OleDbDataAdapter(SQL, AdoContabil)
+        Dim DA_Tabella As New OleDb.OleDbDataAdapter(SQL, AdoContabil)
         ' la SELECT nella transazione aperta; l'INSERT delle righe lette lo ricava il CommandBuilder
-        DA_Clienti.SelectCommand.Transaction = TrContabil
-        Dim CB_Clienti As New OleDb.OleDbCommandBuilder(DA_Clienti)
-        Dim DS_Clienti As New DataSet(sTabella)
-        DS_Clienti.ReadXml(sNomeFileXml)
-        DA_Clienti.FillSchema(DS_Clienti, SchemaType.Source)
-        DS_Clienti.GetChanges()
+        DA_Tabella.SelectCommand.Transaction = TrContabil
+        Dim CB_Tabella As New OleDb.OleDbCommandBuilder(DA_Tabella)
+        Dim DS_Tabella As New DataSet(sTabella)
+        DS_Tabella.ReadXml(sNomeFileXml)
+        DA_Tabella.FillSchema(DS_Tabella, SchemaType.Source)
+        DS_Tabella.GetChanges()
         Try
             ' le righe sono nella tabella letta dal file (la prima), non in quella dello schema
-            DA_Clienti.Update(DS_Clienti.Tables(0))
+            DA_Tabella.Update(DS_Tabella.Tables(0))
         Catch myEx As Exception
             dDbTrRollback(2)
             Throw myEx
@@ -2249,7 +2229,6 @@ errh:
     '       ******************************************************************************************************************************
     Public Function gblSetDefaultPrinterName(ByVal spPrinterName As String) As Boolean
 
-        Dim myDefaultPrinter As String
         'Instantiate a new instance of the printerSettings class
         Dim PrinterSettings As PrinterSettings = New PrinterSettings
 
@@ -2562,46 +2541,45 @@ Optional ByVal spRegistro As String = "", Optional ByVal spMovimento As String =
     '   ******************************************************************************************************************************
     '   01/03/2001
     Public Sub CercaTipoEmail()
-        Dim ret, ret1, ret2, ret4, ret5, ret6 As String
-        ret = ""
-        ret1 = ""
-        ret2 = ""
-        ret4 = ""
-        ret5 = ""
-        ret6 = ""
+        Dim sOutlook, sThunderbird, sOutlookExp, sWinMail, sPredefinito As String
+        sOutlook = ""
+        sThunderbird = ""
+        sOutlookExp = ""
+        sWinMail = ""
+        sPredefinito = ""
 
-        ret = GetMyIni("MAIN", "EMAIL_USA_OUTLOOK")    ' usa outlook standard
-        If ret = "" Then
+        sOutlook = GetMyIni("MAIN", "EMAIL_USA_OUTLOOK")    ' usa outlook standard
+        If sOutlook = "" Then
             '       controllo se il pramtro esiste in database con il vecchio formato
-            ret = LeggiParametro("MAIN", "EMAIL_VIA_OUTLOOK")
-            If ret = "" Then
-                ret = "N"
+            sOutlook = LeggiParametro("MAIN", "EMAIL_VIA_OUTLOOK")
+            If sOutlook = "" Then
+                sOutlook = "N"
             Else
                 '           sono in input da db e lo devo spostare in ini e anullare in database
                 ScriviParametro("MAIN", "EMAIL_VIA_OUTLOOK", "**NON USARE**")
             End If
-            WriMyIni("MAIN", "EMAIL_USA_OUTLOOK", ret)
+            WriMyIni("MAIN", "EMAIL_USA_OUTLOOK", sOutlook)
 
-        ElseIf ret = "**NON USARE**" Then
+        ElseIf sOutlook = "**NON USARE**" Then
 
             WriMyIni("MAIN", "EMAIL_USA_OUTLOOK", "N")
         End If
 
 
-        ret1 = GetMyIni("MAIN", "EMAIL_USA_THUNDERBIRD")    '  usa thunderbird standard
-        If ret1 = "" Then
+        sThunderbird = GetMyIni("MAIN", "EMAIL_USA_THUNDERBIRD")    '  usa thunderbird standard
+        If sThunderbird = "" Then
             '       controllo se il pramtro esiste in database con il vecchio formato
-            ret1 = LeggiParametro("MAIN", "EMAIL_VIA_THUNDERBIRD")
-            If ret1 = "" Then
-                ret1 = "N"
+            sThunderbird = LeggiParametro("MAIN", "EMAIL_VIA_THUNDERBIRD")
+            If sThunderbird = "" Then
+                sThunderbird = "N"
             Else
                 '           sono in input da db e lo devo spostare in ini e anullare in database
                 ScriviParametro("MAIN", "EMAIL_VIA_THUNDERBIRD", "**NON USARE**")
             End If
-            WriMyIni("MAIN", "EMAIL_USA_THUNDERBIRD", ret1)
+            WriMyIni("MAIN", "EMAIL_USA_THUNDERBIRD", sThunderbird)
 
 
-        ElseIf ret1 = "**NON USARE**" Then
+        ElseIf sThunderbird = "**NON USARE**" Then
             WriMyIni("MAIN", "EMAIL_USA_THUNDERBIRD", "N")
         End If
 
@@ -2621,69 +2599,69 @@ Optional ByVal spRegistro As String = "", Optional ByVal spMovimento As String =
             WriMyIni("MAIN", "THUNDERBIRD_PATH", "")
         End If
 
-        ret2 = ""
-        ret2 = GetMyIni("MAIN", "EMAIL_USA_OUTLOOKEXP")
-        If ret2 = "" Then
+        sOutlookExp = ""
+        sOutlookExp = GetMyIni("MAIN", "EMAIL_USA_OUTLOOKEXP")
+        If sOutlookExp = "" Then
             '       controllo se il pramtro esiste in database con il vecchio formato
-            ret2 = LeggiParametro("MAIN", "EMAIL_VIA_OUTLOOKEXP")
-            If ret2 = "" Then
-                ret2 = "N"
+            sOutlookExp = LeggiParametro("MAIN", "EMAIL_VIA_OUTLOOKEXP")
+            If sOutlookExp = "" Then
+                sOutlookExp = "N"
             Else
                 '           sono in input da db e lo devo spostare in ini e anullare in database
                 ScriviParametro("MAIN", "EMAIL_VIA_OUTLOOKEXP", "**NON USARE**")
             End If
-            WriMyIni("MAIN", "EMAIL_USA_OUTLOOKEXP", ret2)
+            WriMyIni("MAIN", "EMAIL_USA_OUTLOOKEXP", sOutlookExp)
 
-        ElseIf ret2 = "**NON USARE**" Then
+        ElseIf sOutlookExp = "**NON USARE**" Then
 
             WriMyIni("MAIN", "EMAIL_USA_OUTLOOKEXP", "N")
         End If
 
 
-        ret4 = ""
-        ret4 = GetMyIni("MAIN", "EMAIL_USA_WINMAIL")
-        If ret4 = "" Then
+        sWinMail = ""
+        sWinMail = GetMyIni("MAIN", "EMAIL_USA_WINMAIL")
+        If sWinMail = "" Then
             '       controllo se il pramtro esiste in database con il vecchio formato
-            ret4 = LeggiParametro("MAIN", "EMAIL_VIA_WINMAIL")
-            If ret4 = "" Then
-                ret4 = "N"
+            sWinMail = LeggiParametro("MAIN", "EMAIL_VIA_WINMAIL")
+            If sWinMail = "" Then
+                sWinMail = "N"
             Else
                 '           sono in input da db e lo devo spostare in ini e anullare in database
                 ScriviParametro("MAIN", "EMAIL_VIA_WINMAIL", "**NON USARE**")
             End If
-            WriMyIni("MAIN", "EMAIL_USA_WINMAIL", ret4)
-        ElseIf ret4 = "**NON USARE**" Then
+            WriMyIni("MAIN", "EMAIL_USA_WINMAIL", sWinMail)
+        ElseIf sWinMail = "**NON USARE**" Then
             WriMyIni("MAIN", "EMAIL_USA_WINMAIL", "N")
         End If
 
-        ret5 = ""
-        ret5 = GetMyIni("MAIN", "EMAIL_USA_PREDEFINITO")
-        If ret5 = "" Then
-            ret5 = "N"
-            WriMyIni("MAIN", "EMAIL_USA_PREDEFINITO", ret5)
+        sPredefinito = ""
+        sPredefinito = GetMyIni("MAIN", "EMAIL_USA_PREDEFINITO")
+        If sPredefinito = "" Then
+            sPredefinito = "N"
+            WriMyIni("MAIN", "EMAIL_USA_PREDEFINITO", sPredefinito)
 
         End If
 
         Dim RetF As String = ""
         sGblTipoEmail = ""
 
-        If UCase(ret) = "S" Or UCase(ret) = "SI" Then
+        If UCase(sOutlook) = "S" Or UCase(sOutlook) = "SI" Then
             RetF = "OUTLOOK"
         End If
 
-        If UCase(ret1) = "S" Or UCase(ret1) = "SI" Then
+        If UCase(sThunderbird) = "S" Or UCase(sThunderbird) = "SI" Then
             RetF = "THUNDERBIRD"
         End If
 
-        If UCase(ret2) = "S" Or UCase(ret2) = "SI" Then
+        If UCase(sOutlookExp) = "S" Or UCase(sOutlookExp) = "SI" Then
             RetF = "OUTLOOKEXP"
         End If
 
-        If UCase(ret4) = "S" Or UCase(ret4) = "SI" Then
+        If UCase(sWinMail) = "S" Or UCase(sWinMail) = "SI" Then
             RetF = "WINMAIL"
         End If
 
-        If UCase(ret5) = "S" Or UCase(ret5) = "SI" Then
+        If UCase(sPredefinito) = "S" Or UCase(sPredefinito) = "SI" Then
             RetF = "PREDEF"
         End If
         sGblTipoEmail = RetF
@@ -2691,10 +2669,9 @@ Optional ByVal spRegistro As String = "", Optional ByVal spMovimento As String =
     End Sub
     '       ******************************************************************************************************************************
     '       file .eml
-    Public Function CreaEML(ByVal spNomefile As String, ByVal spMailFrom As String, ByVal spMailTo As String, ByVal spMmailSubject As String, ByVal spMailText As String, ByVal spFileAttach As String, ByVal spNomeFileAttach As String) As Boolean
+    Public Function CreaEML(ByVal spNomefile As String, ByVal spMailFrom As String, ByVal spMailTo As String, ByVal spMailSubject As String, ByVal spMailText As String, ByVal spFileAttach As String, ByVal spNomeFileAttach As String) As Boolean
         Dim myOutlook, myMail
         Dim sMsg As String
-        Dim sTipoEmail As String
 
         CercaTipoEmail()
 
@@ -2710,7 +2687,7 @@ Optional ByVal spRegistro As String = "", Optional ByVal spMovimento As String =
         If sGblTipoEmail = "OUTLOOKEXP" Or sGblTipoEmail = "WINMAIL" Or sGblTipoEmail = "PREDEF" Then
             '   UNA CLASSE :  fx31mail.vb
             Dim ml As New fx31Mail()
-            ml.SendEmail(spMailFrom, spMailTo, spMmailSubject, spMailText, spFileAttach)
+            ml.SendEmail(spMailFrom, spMailTo, spMailSubject, spMailText, spFileAttach)
             ml.Dispose()
 
             Return True
@@ -2723,7 +2700,7 @@ Optional ByVal spRegistro As String = "", Optional ByVal spMovimento As String =
             With myMail
                 .To = spMailTo
                 .Cc = ""
-                .subject = spMmailSubject
+                .subject = spMailSubject
                 .body = spMailText
                 If Microsoft.VisualBasic.Trim(spFileAttach) <> "" Then
                     .Attachments.Add(spFileAttach)
@@ -2740,7 +2717,7 @@ Optional ByVal spRegistro As String = "", Optional ByVal spMovimento As String =
                 MsgBox("Impostare nei parametri la posizione del file Thinderbird.exe", MsgBoxStyle.Exclamation, "Attenzione")
             Else
                 sMsg = sGblPathThunderbird & "\thunderbird.exe"
-                sMailparms = " -compose " & Chr(34) & "to='" & spMailTo & "',from='" & spMailFrom & "',subject='" & spMmailSubject & "',body='" & spMailText & Chr(39)
+                sMailparms = " -compose " & Chr(34) & "to='" & spMailTo & "',from='" & spMailFrom & "',subject='" & spMailSubject & "',body='" & spMailText & Chr(39)
 
                 If Microsoft.VisualBasic.Trim(spFileAttach) <> "" Then
                     sMailparms = sMailparms & ",attachment='" & spFileAttach & Chr(39)
