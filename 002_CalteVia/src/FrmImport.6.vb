@@ -110,15 +110,15 @@ Partial Public Class FrmImport
 
         'scorre l'elenco file e verifica se deve importare bolle o fatture e se il file è di Bolle fa il pre-calcolo
         For idx = 0 To fil.Count - 1
-            Dim nHDBOL As Integer = 0
-            Dim nTC As Integer = 0
-            Dim nArg As Integer = 0
-            Dim nDDT As Integer = 0
+            Dim nIDG As Integer = 0
+            Dim nBS As Integer = 0
+            Dim nEG01 As Integer = 0
             Dim nDEMO As Integer = 0
             Dim nSACCHI As Integer = 0
             Dim nSACCHI2025 As Integer = 0
-            Dim nBH As Integer = 0
-            Dim nTRE As Integer = 0
+            Dim nEMMEPI As Integer = 0
+            Dim nIDRO As Integer = 0
+            Dim nARGO As Integer = 0
 
             Dim fnr As Integer = 0
             fnr = FreeFile()
@@ -126,8 +126,8 @@ Partial Public Class FrmImport
             Dim s1 As String
             Dim s2 As String
             Dim s3 As String
-            Dim s21 As String
-            Dim s22 As String
+            Dim s5 As String
+            Dim s6 As String
 
 
             ' Each read has its own Try because LineInput throws at end of file; a file shorter
@@ -147,24 +147,24 @@ Partial Public Class FrmImport
             Catch ex As Exception
                 s3 = ""
             End Try
-            s21 = ""
-            s22 = ""
+            s5 = ""
+            s6 = ""
             If Trim(s3) <> "" Then
                 If Mid(s3, 1, 8) = "Data   :" Then
                     Try
-                        Dim s42 As String = LineInput(fnr)
+                        Dim s4 As String = LineInput(fnr)
                     Catch ex As Exception
 
                     End Try
                     Try
-                        s21 = LineInput(fnr)
+                        s5 = LineInput(fnr)
                     Catch ex As Exception
-                        s21 = ""
+                        s5 = ""
                     End Try
                     Try
-                        s22 = LineInput(fnr)
+                        s6 = LineInput(fnr)
                     Catch ex As Exception
-                        s22 = ""
+                        s6 = ""
                     End Try
                 End If
             End If
@@ -187,18 +187,18 @@ Partial Public Class FrmImport
             'se il file è di BOLLE faccio pre-calcolo
             If (sNome.StartsWith("idg_bol", StringComparison.OrdinalIgnoreCase) = True Or sNome.StartsWith("bol", StringComparison.OrdinalIgnoreCase) = True) _
                And Mid(s1, 1, 5).ToUpper = "HDBOL" Then
-                nHDBOL = nHDBOL + 1
+                nIDG = nIDG + 1
             End If
             If Mid(s1, 1, 1).ToUpper = "T" And Mid(s2, 1, 1).ToUpper = "C" And _
                 IsNumeric(Mid(s1, 2, 7)) And IsNumeric(Mid(s2, 2, 7)) And IsNumeric(Mid(s1, 9, 2)) _
                 And Mid(s1, 11, 1) = "/" And IsNumeric(Mid(s1, 12, 2)) And Mid(s1, 14, 1) = "/" _
                 And IsNumeric(Mid(s1, 15, 2)) And IsNumeric(Mid(s1, 17, 11)) Then
-                nTC = nTC + 1
+                nBS = nBS + 1
             End If
             If qR.Count > 4 Then
                 If qR(0).Trim = "Des.Tipo Docum." And qR(1).Trim = "Num.Documento" And qR(2).Trim = "Data Docum." _
                     And qR(3).Trim = "Numero Rifer." And qR(4).Trim = "Data Rifer." And Mid(rR(0).Trim, 1, 5) = "Docum" Then
-                    nArg = nArg + 1
+                    nEG01 = nEG01 + 1
                 End If
             End If
             'controllo tracciato DDT
@@ -207,7 +207,7 @@ Partial Public Class FrmImport
                     ' Compares the 12 characters after "DDT_" in the file name with columns 41–52
                     ' of the first line.
                     If Mid(sNome, 5, 12) = Mid(s1, 41, 12) And Mid(s1, 1, 1) = "C" Then
-                        nDDT = nDDT + 1
+                        nDEMO = nDEMO + 1
                     End If
                 End If
             End If
@@ -217,28 +217,28 @@ Partial Public Class FrmImport
             If Mid(s1, 4, 2).ToUpper = "D " And Mid(s1, 6, 2).ToUpper = "20" _
                  AndAlso (IsDate(Mid(s1, 23, 2) + "/" + Mid(s1, 21, 2) + "/" + Mid(s1, 17, 4)) _
                  And IsNumeric(Mid(s1, 25, 4))) Then
-                nDEMO = nDEMO + 1
+                nSACCHI = nSACCHI + 1
             End If
             'controllo tracciato Sacchi
             If InStr(s1, "Numero DDT;Numero consegna;Codice Destinazione Merce;Descrizione Destinazione Merce") > 0 _
                 And InStr(s1, "Filiale;Tipo di consegna;Data Documento;numero riga;Numero Protocollo") > 0 Then
-                nSACCHI = nSACCHI + 1
+                nSACCHI2025 = nSACCHI2025 + 1
             End If
             If Mid(s1, 1, 2).ToUpper = "BH" And Mid(s2, 1, 2).ToUpper = "BD" Or _
                 Mid(s2, 1, 2).ToUpper = "BH" And Mid(s3, 1, 2).ToUpper = "BD" Then
 
-                nSACCHI2025 = nSACCHI2025 + 1
+                nEMMEPI = nEMMEPI + 1
 
             End If
             If Mid(s1, 1, 2) = "01" And Mid(s2, 1, 2).ToUpper = "02" And Mid(s1, 30, 4).ToUpper = "IDRO" Or _
                 Mid(s2, 1, 2) = "01" And Mid(s3, 1, 2).ToUpper = "02" And Mid(s2, 30, 4).ToUpper = "IDRO" Then
 
-                nBH = nBH + 1
+                nIDRO = nIDRO + 1
 
             End If
             If Mid(s3, 1, 8) = "Data   :" Then
-                If Mid(s21, 1, 8) = "Vettore/" And Mid(s22, 1, 8) = "--------" Then
-                    nTRE = nTRE + 1
+                If Mid(s5, 1, 8) = "Vettore/" And Mid(s6, 1, 8) = "--------" Then
+                    nARGO = nARGO + 1
                 End If
             End If
             If Not My.Computer.FileSystem.DirectoryExists(sPathFileTemp + "\ORIG") Then MkDir(sPathFileTemp + "\ORIG")
@@ -247,99 +247,96 @@ Partial Public Class FrmImport
             Dim vpath As String = ""
 
 
-            ' The file name comes back in the third argument, as in the other calls, so vpath
-            ' holds the bare name and vanome the folder; every copy and delete below combines
-            ' vpath with sPathFileTemp.
-            Call SeparaPathFile(fil(idx), vanome, vpath)
+            Call SeparaPathFile(fil(idx), vpath, vanome)
             ' The order of these checks is the precedence: a file that matches several layouts
             ' goes only to the first reader in the chain. A file matching none stays in the
             ' folder. Only the ARGO branch moves the original depending on the reader's result;
             ' every other branch moves it whatever the reader did.
-            If nTC > 0 Then
+            If nBS > 0 Then
                 LeggiFileBS(fil(idx))
                 If Not My.Computer.FileSystem.DirectoryExists(sPathFileTemp + "\ORIG\BIESSE") Then MkDir(sPathFileTemp + "\ORIG\BIESSE")
-                Call FileCopy(Path.Combine(sPathFileTemp, vpath), Path.Combine(sPathFileTemp + "\ORIG\BIESSE", vpath))
-                If My.Computer.FileSystem.FileExists(Path.Combine(sPathFileTemp + "\ORIG\BIESSE", vpath)) Then
-                    Kill(Path.Combine(sPathFileTemp, vpath))
+                Call FileCopy(Path.Combine(sPathFileTemp, vanome), Path.Combine(sPathFileTemp + "\ORIG\BIESSE", vanome))
+                If My.Computer.FileSystem.FileExists(Path.Combine(sPathFileTemp + "\ORIG\BIESSE", vanome)) Then
+                    Kill(Path.Combine(sPathFileTemp, vanome))
                 End If
                 ' Moves a zip with the same name as the text file if one is still there, e.g.
                 ' "t123.txt" becomes "T123.ZIP"; the upper-casing does not matter on Windows
                 ' paths.
-                If My.Computer.FileSystem.FileExists(Path.Combine(sPathFileTemp, Replace(vpath.ToUpper, ".TXT", ".ZIP", 1, -1, CompareMethod.Binary))) Then
-                    Call FileCopy(Path.Combine(sPathFileTemp, Replace(vpath.ToUpper, ".TXT", ".ZIP", 1, -1, CompareMethod.Binary)), _
-                                  Path.Combine(sPathFileTemp + "\ORIG\BIESSE", Replace(vpath.ToUpper, ".TXT", ".ZIP", 1, -1, CompareMethod.Binary)))
-                    If My.Computer.FileSystem.FileExists(Path.Combine(sPathFileTemp + "\ORIG\BIESSE", Replace(vpath.ToUpper, ".TXT", ".ZIP", 1, -1, CompareMethod.Binary))) Then
-                        Kill(Path.Combine(sPathFileTemp, Replace(vpath.ToUpper, ".TXT", ".ZIP", 1, -1, CompareMethod.Binary)))
+                If My.Computer.FileSystem.FileExists(Path.Combine(sPathFileTemp, Replace(vanome.ToUpper, ".TXT", ".ZIP", 1, -1, CompareMethod.Binary))) Then
+                    Call FileCopy(Path.Combine(sPathFileTemp, Replace(vanome.ToUpper, ".TXT", ".ZIP", 1, -1, CompareMethod.Binary)), _
+                                  Path.Combine(sPathFileTemp + "\ORIG\BIESSE", Replace(vanome.ToUpper, ".TXT", ".ZIP", 1, -1, CompareMethod.Binary)))
+                    If My.Computer.FileSystem.FileExists(Path.Combine(sPathFileTemp + "\ORIG\BIESSE", Replace(vanome.ToUpper, ".TXT", ".ZIP", 1, -1, CompareMethod.Binary))) Then
+                        Kill(Path.Combine(sPathFileTemp, Replace(vanome.ToUpper, ".TXT", ".ZIP", 1, -1, CompareMethod.Binary)))
                     End If
                 End If
             Else
-                If nHDBOL > 0 Then
-                    LeggiFileIDG(Path.Combine(sPathFileTemp, vpath))
+                If nIDG > 0 Then
+                    LeggiFileIDG(Path.Combine(sPathFileTemp, vanome))
                     If Not My.Computer.FileSystem.DirectoryExists(sPathFileTemp + "\ORIG\IDG") Then MkDir(sPathFileTemp + "\ORIG\IDG")
-                    Call FileCopy(Path.Combine(sPathFileTemp, vpath), Path.Combine(sPathFileTemp + "\ORIG\IDG", vpath))
-                    If My.Computer.FileSystem.FileExists(Path.Combine(sPathFileTemp + "\ORIG\IDG", vpath)) Then
-                        Kill(Path.Combine(sPathFileTemp, vpath))
+                    Call FileCopy(Path.Combine(sPathFileTemp, vanome), Path.Combine(sPathFileTemp + "\ORIG\IDG", vanome))
+                    If My.Computer.FileSystem.FileExists(Path.Combine(sPathFileTemp + "\ORIG\IDG", vanome)) Then
+                        Kill(Path.Combine(sPathFileTemp, vanome))
                     End If
                 Else
-                    If nArg > 0 Then
+                    If nEG01 > 0 Then
                         ' fil(idx) is already a full path, so Path.Combine returns it unchanged.
                         LeggiFileEleGru01(Path.Combine(sPathFileTemp, fil(idx)))
                         If Not My.Computer.FileSystem.DirectoryExists(sPathFileTemp + "\ORIG\ELETROGR01") Then MkDir(sPathFileTemp + "\ORIG\ELETROGR01")
-                        Call FileCopy(Path.Combine(sPathFileTemp, vpath), Path.Combine(sPathFileTemp + "\ORIG\ELETROGR01", vpath))
-                        If My.Computer.FileSystem.FileExists(Path.Combine(sPathFileTemp + "\ORIG\ELETROGR01", vpath)) Then
-                            Kill(Path.Combine(sPathFileTemp, vpath))
+                        Call FileCopy(Path.Combine(sPathFileTemp, vanome), Path.Combine(sPathFileTemp + "\ORIG\ELETROGR01", vanome))
+                        If My.Computer.FileSystem.FileExists(Path.Combine(sPathFileTemp + "\ORIG\ELETROGR01", vanome)) Then
+                            Kill(Path.Combine(sPathFileTemp, vanome))
                         End If
                     Else
-                        If nDDT > 0 Then
+                        If nDEMO > 0 Then
                             LeggiFileDEMO(Path.Combine(sPathFileTemp, fil(idx)))
                             If Not My.Computer.FileSystem.DirectoryExists(sPathFileTemp + "\ORIG\DEMO") Then MkDir(sPathFileTemp + "\ORIG\DEMO")
-                            Call FileCopy(Path.Combine(sPathFileTemp, vpath), Path.Combine(sPathFileTemp + "\ORIG\DEMO", vpath))
-                            If My.Computer.FileSystem.FileExists(Path.Combine(sPathFileTemp + "\ORIG\DEMO", vpath)) Then
-                                Kill(Path.Combine(sPathFileTemp, vpath))
+                            Call FileCopy(Path.Combine(sPathFileTemp, vanome), Path.Combine(sPathFileTemp + "\ORIG\DEMO", vanome))
+                            If My.Computer.FileSystem.FileExists(Path.Combine(sPathFileTemp + "\ORIG\DEMO", vanome)) Then
+                                Kill(Path.Combine(sPathFileTemp, vanome))
                             End If
                         Else
-                            If nDEMO > 0 Then
+                            If nSACCHI > 0 Then
                                 LeggiFileSACCHI(Path.Combine(sPathFileTemp, fil(idx)))
                                 If Not My.Computer.FileSystem.DirectoryExists(sPathFileTemp + "\ORIG\SACCHI") Then MkDir(sPathFileTemp + "\ORIG\SACCHI")
-                                Call FileCopy(Path.Combine(sPathFileTemp, vpath), Path.Combine(sPathFileTemp + "\ORIG\SACCHI", vpath))
-                                If My.Computer.FileSystem.FileExists(Path.Combine(sPathFileTemp + "\ORIG\SACCHI", vpath)) Then
-                                    Kill(Path.Combine(sPathFileTemp, vpath))
+                                Call FileCopy(Path.Combine(sPathFileTemp, vanome), Path.Combine(sPathFileTemp + "\ORIG\SACCHI", vanome))
+                                If My.Computer.FileSystem.FileExists(Path.Combine(sPathFileTemp + "\ORIG\SACCHI", vanome)) Then
+                                    Kill(Path.Combine(sPathFileTemp, vanome))
                                 End If
                             Else
-                                If nSACCHI > 0 Then
+                                If nSACCHI2025 > 0 Then
                                     LeggiFileSACCHI2025(Path.Combine(sPathFileTemp, fil(idx)))
                                     If Not My.Computer.FileSystem.DirectoryExists(sPathFileTemp + "\ORIG\SACCHI") Then MkDir(sPathFileTemp + "\ORIG\SACCHI")
-                                    Call FileCopy(Path.Combine(sPathFileTemp, vpath), Path.Combine(sPathFileTemp + "\ORIG\SACCHI", vpath))
-                                    If My.Computer.FileSystem.FileExists(Path.Combine(sPathFileTemp + "\ORIG\SACCHI", vpath)) Then
-                                        Kill(Path.Combine(sPathFileTemp, vpath))
+                                    Call FileCopy(Path.Combine(sPathFileTemp, vanome), Path.Combine(sPathFileTemp + "\ORIG\SACCHI", vanome))
+                                    If My.Computer.FileSystem.FileExists(Path.Combine(sPathFileTemp + "\ORIG\SACCHI", vanome)) Then
+                                        Kill(Path.Combine(sPathFileTemp, vanome))
                                     End If
                                 Else
-                                    If nSACCHI2025 > 0 Then
+                                    If nEMMEPI > 0 Then
                                         LeggiFileEmmePI(Path.Combine(sPathFileTemp, fil(idx)))
                                         If Not My.Computer.FileSystem.DirectoryExists(sPathFileTemp + "\ORIG\EMMEPI") Then MkDir(sPathFileTemp + "\ORIG\EMMEPI")
-                                        Call FileCopy(Path.Combine(sPathFileTemp, vpath), Path.Combine(sPathFileTemp + "\ORIG\EMMEPI", vpath))
-                                        If My.Computer.FileSystem.FileExists(Path.Combine(sPathFileTemp + "\ORIG\EMMEPI", vpath)) Then
-                                            Kill(Path.Combine(sPathFileTemp, vpath))
+                                        Call FileCopy(Path.Combine(sPathFileTemp, vanome), Path.Combine(sPathFileTemp + "\ORIG\EMMEPI", vanome))
+                                        If My.Computer.FileSystem.FileExists(Path.Combine(sPathFileTemp + "\ORIG\EMMEPI", vanome)) Then
+                                            Kill(Path.Combine(sPathFileTemp, vanome))
                                         End If
                                     Else
-                                        If nBH > 0 Then
+                                        If nIDRO > 0 Then
                                             LeggiFileIDROCENTRO(Path.Combine(sPathFileTemp, fil(idx)))
                                             If Not My.Computer.FileSystem.DirectoryExists(sPathFileTemp + "\ORIG\IDROCENTRO") Then MkDir(sPathFileTemp + "\ORIG\IDROCENTRO")
-                                            Call FileCopy(Path.Combine(sPathFileTemp, vpath), Path.Combine(sPathFileTemp + "\ORIG\IDROCENTRO", vpath))
-                                            If My.Computer.FileSystem.FileExists(Path.Combine(sPathFileTemp + "\ORIG\IDROCENTRO", vpath)) Then
-                                                Kill(Path.Combine(sPathFileTemp, vpath))
+                                            Call FileCopy(Path.Combine(sPathFileTemp, vanome), Path.Combine(sPathFileTemp + "\ORIG\IDROCENTRO", vanome))
+                                            If My.Computer.FileSystem.FileExists(Path.Combine(sPathFileTemp + "\ORIG\IDROCENTRO", vanome)) Then
+                                                Kill(Path.Combine(sPathFileTemp, vanome))
                                             End If
                                         Else
-                                            If nTRE > 0 Then
+                                            If nARGO > 0 Then
 
                                                 ' Here the original is moved only when the reader
                                                 ' returns True, so a file it rejects stays for the
                                                 ' next scan.
                                                 If LeggiFileARGO(Path.Combine(sPathFileTemp, fil(idx))) = True Then
                                                     If Not My.Computer.FileSystem.DirectoryExists(sPathFileTemp + "\ORIG\ARGO") Then MkDir(sPathFileTemp + "\ORIG\ARGO")
-                                                    Call FileCopy(Path.Combine(sPathFileTemp, vpath), Path.Combine(sPathFileTemp + "\ORIG\ARGO", vpath))
-                                                    If My.Computer.FileSystem.FileExists(Path.Combine(sPathFileTemp + "\ORIG\ARGO", vpath)) Then
-                                                        Kill(Path.Combine(sPathFileTemp, vpath))
+                                                    Call FileCopy(Path.Combine(sPathFileTemp, vanome), Path.Combine(sPathFileTemp + "\ORIG\ARGO", vanome))
+                                                    If My.Computer.FileSystem.FileExists(Path.Combine(sPathFileTemp + "\ORIG\ARGO", vanome)) Then
+                                                        Kill(Path.Combine(sPathFileTemp, vanome))
                                                     End If
                                                 End If
 
