@@ -10,7 +10,7 @@ Module CalteViaGlobal
 
     ' parametri FTP della sezione CONNESSIONE dell'ini (frmImpDDT e FrmImport)
     Public Sub LeggiParametriFtpIni(ByRef sServerFTP As String, ByRef sUteFTP As String, ByRef sPwdFTP As String,
-                                    ByRef sPwdCryptFTP As String, ByRef sPathUsePassive As String, ByRef sPathB2B As String)
+                                    ByRef sPwdCryptFTP As String, ByRef sUsePassive As String, ByRef sPathB2B As String)
         sServerFTP = GetMyIni("CONNESSIONE", "FTPSERVER")
         If sServerFTP = "" Then
             WriMyIni("CONNESSIONE", "FTPSERVER", "")
@@ -37,13 +37,13 @@ Module CalteViaGlobal
             sPwdFTP = oEnc.decryptString(sPwdCryptFTP)
         End If
 
-        sPathUsePassive = GetMyIni("CONNESSIONE", "FTPUSEPASSIVE")
-        If sPathUsePassive = "" Then
+        sUsePassive = GetMyIni("CONNESSIONE", "FTPUSEPASSIVE")
+        If sUsePassive = "" Then
             WriMyIni("CONNESSIONE", "FTPUSEPASSIVE", "SI")
         End If
-        sPathUsePassive = UCase(sPathUsePassive)
-        If sPathUsePassive = "S" Then
-            sPathUsePassive = "SI"
+        sUsePassive = UCase(sUsePassive)
+        If sUsePassive = "S" Then
+            sUsePassive = "SI"
         End If
 
         sPathB2B = GetMyIni("CONNESSIONE", "FTPPATHB2B")

@@ -13,7 +13,7 @@ Public Class FrmAnalisiVenduto
     Dim iMaxCols As Integer
     Private vCliCod As New List(Of Integer)
 
-    Private Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub FrmAnalisiVenduto_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         ' clienti nella combo, come in FrmVerificaConsegnato
         valvaNor.Globale.CreaRsAdo("SELECT CLIENTE , RAG_SOC1 FROM ANAG_CLI WHERE OBSOLETO = 0 ORDER BY RAG_SOC1 ", 2, False)
         For Each oRiga As DataRow In valvaNor.Globale.dtAdo.Rows

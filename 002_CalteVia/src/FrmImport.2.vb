@@ -167,7 +167,7 @@ Partial Public Class FrmImport
 
     ' parametri FTP dell'ini, come in frmImpDDT
     Public Sub leggiParametriFtp()
-        LeggiParametriFtpIni(sServerFTP, sUteFTP, sPwdFTP, sPwdCryptFTP, sPathUsePassive, sPathB2B)
+        LeggiParametriFtpIni(sServerFTP, sUteFTP, sPwdFTP, sPwdCryptFTP, sUsePassive, sPathB2B)
     End Sub
 
     ''' <summary>

@@ -469,7 +469,7 @@ Partial Public Class FrmImport
     Friend WithEvents dgDoc As DataGridView
 
     Dim sServerFTP, sUteFTP, sPwdFTP, sPwdCryptFTP As String
-    Dim sPathUsePassive As String
+    Dim sUsePassive As String
     Dim sPathB2B, sPathOrig As String
 
     Dim ssql As String

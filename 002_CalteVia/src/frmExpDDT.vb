@@ -22,7 +22,7 @@ Public Class frmExpDDT
     Dim sCodSocieta As String
 
     ' variabili per upload ftp
-    Dim vsFileCeck() As String
+    Dim vsFileCheck() As String
     Dim vsFileCreati() As String
     Dim vsPathClienti() As String
     Dim vsAnnoDDT() As String
@@ -39,7 +39,7 @@ Public Class frmExpDDT
     Dim sUteFTP As String
     Dim sPwdFTP As String
     Dim sPwdCryptFTP As String
-    Dim sPathUsePassive As String
+    Dim sUsePassive As String
     Dim sPathB2B As String
 
 
@@ -112,13 +112,13 @@ Public Class frmExpDDT
         ' Cerco i clienti abilitati al download degli ordini
         CercaClientiAbilitati()
 
-        Dim sWriCli As String = ""
+        Dim sWhereCli As String = ""
         For i As Integer = 0 To vCliAbilitati.Count - 1
             ' Numeric codes are taken as VAT numbers, anything else as fiscal codes.
             If IsNumeric(vCliAbilitati(i)) Then
-                sWriCli = sWriCli & " OR PART_IVA = " & T2DB(vCliAbilitati(i))
+                sWhereCli = sWhereCli & " OR PART_IVA = " & T2DB(vCliAbilitati(i))
             Else
-                sWriCli = sWriCli & " OR COD_FISC = " & T2DB(vCliAbilitati(i))
+                sWhereCli = sWhereCli & " OR COD_FISC = " & T2DB(vCliAbilitati(i))
             End If
         Next
 
@@ -134,9 +134,9 @@ Public Class frmExpDDT
         sSQL = "SELECT CLIENTE , RAG_SOC1, RAG_SOC2 FROM ANAG_CLI "
         sSQL = sSQL & " WHERE OBSOLETO = 0 "
 
-        If sWriCli <> "" Then
+        If sWhereCli <> "" Then
             ' Mid from position 4 drops the leading " OR" before the first term.
-            sSQL = sSQL & " AND (" & Mid(sWriCli, 4) & ") "
+            sSQL = sSQL & " AND (" & Mid(sWhereCli, 4) & ") "
         End If
         sSQL = sSQL & " ORDER BY RAG_SOC1 "
 
@@ -548,12 +548,12 @@ Public Class frmExpDDT
         ReDim vsDataDocDDT(-1)
         ReDim vsClienteDDT(-1)
         ReDim vsDataEspDDT(-1)
-        ReDim vsFileCeck(-1)
+        ReDim vsFileCheck(-1)
         ReDim vsPathClienti(-1)
 
         Dim sPartIvaCli As String
         Dim sFileDDT As String
-        Dim sWriCli As String = ""
+        Dim sWhereCli As String = ""
 
         ' Controllo in base ai filtri cosa c'è da esportare
         tsPb1.Visible = True
@@ -571,13 +571,13 @@ Public Class frmExpDDT
 
             ' Unlike CaricaClienti, each code is matched against both PART_IVA and COD_FISC.
             For iCount = 0 To vCliAbilitati.Count - 1
-                sWriCli = sWriCli & " OR  C.PART_IVA = " & T2DB(vCliAbilitati(iCount))
-                sWriCli = sWriCli & " OR  C.COD_FISC = " & T2DB(vCliAbilitati(iCount))
+                sWhereCli = sWhereCli & " OR  C.PART_IVA = " & T2DB(vCliAbilitati(iCount))
+                sWhereCli = sWhereCli & " OR  C.COD_FISC = " & T2DB(vCliAbilitati(iCount))
             Next
 
             ' Mid from position 5 drops the leading " OR " of the first term. This needs at least
             ' one enabled customer, otherwise the parenthesis is empty.
-            sSQL = sSQL & "AND (" & Mid(sWriCli, 5) & ")"
+            sSQL = sSQL & "AND (" & Mid(sWhereCli, 5) & ")"
         End If
 
 
@@ -638,10 +638,10 @@ Public Class frmExpDDT
                 sPartIvaCli = DBT2T(dtAdo, iAdo, "COD_FISC")
             End If
 
-            ReDim Preserve vsFileCeck(iCount)
+            ReDim Preserve vsFileCheck(iCount)
             ReDim Preserve vsPathClienti(iCount)
 
-            vsFileCeck(iCount) = sFileDDT
+            vsFileCheck(iCount) = sFileDDT
             vsPathClienti(iCount) = sPartIvaCli
 
             iCount = iCount + 1
@@ -683,12 +683,12 @@ Public Class frmExpDDT
                 ' Only notes already sent are checked. A file under ELAB/, where the customer's
                 ' import moves it, shows green (image 1), one still in the customer folder shows
                 ' image 0, and one in neither place shows red (image 2).
-                sFileToCheck = sPathB2B & vsPathClienti(iCount) & "/ELAB/" & vsFileCeck(iCount)
+                sFileToCheck = sPathB2B & vsPathClienti(iCount) & "/ELAB/" & vsFileCheck(iCount)
                 If oFtp.FtpFileExists(sFileToCheck) Then
                     lst_item.ImageIndex = 1
                     lst_item.ForeColor = System.Drawing.Color.DarkGreen
                 Else
-                    sFileToCheck = sPathB2B & vsPathClienti(iCount) & "/" & vsFileCeck(iCount)
+                    sFileToCheck = sPathB2B & vsPathClienti(iCount) & "/" & vsFileCheck(iCount)
                     If oFtp.FtpFileExists(sFileToCheck) Then
                         lst_item.ImageIndex = 0
                     Else
@@ -796,14 +796,14 @@ Public Class frmExpDDT
             sPwdFTP = spEnc.decryptString(sPwdCryptFTP)
         End If
 
-        sPathUsePassive = Globale.GetMyIni("CONNESSIONE", "FTPUSEPASSIVE")
-        If sPathUsePassive = "" Then
+        sUsePassive = Globale.GetMyIni("CONNESSIONE", "FTPUSEPASSIVE")
+        If sUsePassive = "" Then
             Globale.WriMyIni("CONNESSIONE", "FTPUSEPASSIVE", "SI")
         End If
         ' A value of "S" is normalised to "SI".
-        sPathUsePassive = UCase(sPathUsePassive)
-        If sPathUsePassive = "S" Then
-            sPathUsePassive = "SI"
+        sUsePassive = UCase(sUsePassive)
+        If sUsePassive = "S" Then
+            sUsePassive = "SI"
         End If
 
         sPathB2B = Globale.GetMyIni("CONNESSIONE", "FTPPATH_B2B")
@@ -837,13 +837,13 @@ Public Class frmExpDDT
 
                 ' Up to three existence checks. A leftover test file is deleted at the first hit,
                 ' so the upload below starts from a clean state.
-                Dim nNtentativi As Integer = 0
-                Do While nNtentativi < 3
+                Dim nTentativi As Integer = 0
+                Do While nTentativi < 3
                     If oFtp.FtpFileExists(sPathB2B & sPartIvaSoc & "/TestFTP.TXT") Then
                         oFtp.FtpDelete(sPathB2B & sPartIvaSoc & "/TestFTP.TXT")
-                        nNtentativi = 3
+                        nTentativi = 3
                     Else
-                        nNtentativi = nNtentativi + 1
+                        nTentativi = nTentativi + 1
                     End If
                 Loop
 

@@ -183,7 +183,7 @@ Partial Public Class frmImpDDT
 
 #Region "Fornitura"
     Public Sub leggiParametriFtp()
-        LeggiParametriFtpIni(sServerFTP, sUteFTP, sPwdFTP, sPwdCryptFTP, sPathUsePassive, sPathB2B)
+        LeggiParametriFtpIni(sServerFTP, sUteFTP, sPwdFTP, sPwdCryptFTP, sUsePassive, sPathB2B)
     End Sub
 #End Region
 

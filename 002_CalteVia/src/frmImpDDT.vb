@@ -17,7 +17,7 @@ Partial Public Class frmImpDDT
     Private sUteFTP As String
     Private sPwdFTP As String
     Private sPwdCryptFTP As String
-    Private sPathUsePassive As String
+    Private sUsePassive As String
     Private sPathB2B As String
     Private bPrimaVolta As Boolean
     Private svUnmisPart() As String

@@ -9,9 +9,9 @@ Partial Public Class FrmImport
 
     Private Sub cmdVerificaVendite_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdVerificaVendite.Click
 
-        Dim FrmVerifVenditeZoo As New FrmVerificaConsegnato
+        Dim FrmVerifConsegnato As New FrmVerificaConsegnato
 
-        FrmVerifVenditeZoo.ShowDialog()
+        FrmVerifConsegnato.ShowDialog()
     End Sub
 
     Private Sub cmdVerifDescArt_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdVerifDescArt.Click
@@ -179,9 +179,9 @@ Partial Public Class FrmImport
         Kill(spNomeFile)
 
 
-        Dim fileAppoggTest As StreamWriter
-        fileAppoggTest = New StreamWriter(spNomeFile)
-        fileAppoggTest.AutoFlush = True
+        Dim fileRiscritto As StreamWriter
+        fileRiscritto = New StreamWriter(spNomeFile)
+        fileRiscritto.AutoFlush = True
 
         reader = New StreamReader(sAppoggio)
 
@@ -212,16 +212,16 @@ Partial Public Class FrmImport
                 End If
 
             End While
-            fileAppoggTest.WriteLine(sRiga)
+            fileRiscritto.WriteLine(sRiga)
             iCont = iCont + 1
         End While
         reader.Close()
         reader.Dispose()
 
 
-        fileAppoggTest.Flush()
-        fileAppoggTest.Close()
-        fileAppoggTest.Dispose()
+        fileRiscritto.Flush()
+        fileRiscritto.Close()
+        fileRiscritto.Dispose()
 
         ScriviLOG("Fine verifica file", "4")
     End Sub
@@ -343,7 +343,7 @@ Partial Public Class FrmImport
     End Sub
 
     Private Sub dgDoc_CellContentClick(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles dgDoc.CellContentClick
-        Dim spSitoDittoTipoOrigine As String
+        Dim spCodiceBreve As String
 
         Dim iForn As Long
         Dim spIvaForn As String
@@ -402,11 +402,11 @@ Partial Public Class FrmImport
                     ' the same indices as the field names: 0 FORNITORE, 1 CODICE2, 3 PART_IVA.
                     iForn = Val(V1_listcampi(0))
                     spIvaForn = V1_listcampi(3)
-                    spSitoDittoTipoOrigine = V1_listcampi(1)
+                    spCodiceBreve = V1_listcampi(1)
 
                     ' CODICE2 names the ORIG subfolder where the PDF is filed and PART_IVA is sent
                     ' as fileModel, so both are checked before the service is called.
-                    If Trim(spSitoDittoTipoOrigine) = "" Then
+                    If Trim(spCodiceBreve) = "" Then
                         ScriviLOG("Il fornitore selezionato non ha il codice breve, necessario per la creazione delle cartelle dove copiare i file PDF originali dopo la trascodifica", "4")
                         MsgBox("Il fornitore selezionato non ha il codice breve, necessario per la creazione delle cartelle dove copiare i file PDF originali dopo la trascodifica" & vbCr & vbCr & _
                                "Impostare il codice breve e ritentare l'operazione.", MsgBoxStyle.Exclamation, Me.Text)
@@ -426,7 +426,7 @@ Partial Public Class FrmImport
                     If fChiamaTrascodificaPDF(dgDoc.Rows(e.RowIndex).Cells(sColPathFile).Value,
                                            dgDoc.Rows(e.RowIndex).Cells(sColNomeFile).Value,
                                            spIvaForn,
-                                           spSitoDittoTipoOrigine,
+                                           spCodiceBreve,
                                            Format(iForn, "00000")) Then
                         AnalizzapathLocale()
                     Else
@@ -455,13 +455,13 @@ Partial Public Class FrmImport
     ''' Returns True only after the XML has been written and the PDF copied to ORIG\&lt;codice2&gt;;
     ''' every other path ends at Errore_trasco with False.
     ''' </summary>
-    Public Function fChiamaTrascodificaPDF(ByVal spPathefilePDF As String, ByVal spNomefilePDF As String, ByVal spPivaForn As String, ByVal spCodice2 As String, ByVal spCodForn As String) As Boolean
+    Public Function fChiamaTrascodificaPDF(ByVal spPathFilePDF As String, ByVal spNomefilePDF As String, ByVal spPivaForn As String, ByVal spCodice2 As String, ByVal spCodForn As String) As Boolean
 
         Dim jData As clsJson = New clsJson
         Dim dResp As Newtonsoft.Json.Linq.JObject
         Dim spFileOut As String
 
-        spFileOut = spPathefilePDF & "\" & spNomefilePDF
+        spFileOut = spPathFilePDF & "\" & spNomefilePDF
 
         Dim sDocNum As String
 
@@ -570,16 +570,16 @@ Partial Public Class FrmImport
                 If sResp <> "" Then
 
                     ' An XML file with the same name is deleted before the new one is created.
-                    If Dir(spPathefilePDF & "\" & sResp) <> "" Then
-                        ScriviLOG("Trovato giè il file XML: " & spPathefilePDF & "\" & sResp & " lo cancella.", "4")
-                        Kill(spPathefilePDF & "\" & sResp)
+                    If Dir(spPathFilePDF & "\" & sResp) <> "" Then
+                        ScriviLOG("Trovato giè il file XML: " & spPathFilePDF & "\" & sResp & " lo cancella.", "4")
+                        Kill(spPathFilePDF & "\" & sResp)
                         Application.DoEvents()
                         System.Threading.Thread.Sleep(2000)
                     End If
 
-                    ScriviLOG("Creazione del file XML: " & spPathefilePDF & "\" & sResp, "4")
+                    ScriviLOG("Creazione del file XML: " & spPathFilePDF & "\" & sResp, "4")
 
-                    Dim fs As System.IO.FileStream = IO.File.Create(spPathefilePDF & "\" & sResp)
+                    Dim fs As System.IO.FileStream = IO.File.Create(spPathFilePDF & "\" & sResp)
 
                     ScriviLOG("Conversione da B64 a XML: ", "4")
                     Dim converted() As Byte = Convert.FromBase64String(string_base64)
@@ -589,18 +589,18 @@ Partial Public Class FrmImport
                     fs.Close()
 
                     ' Verifica se il file è stato creato
-                    If Dir(spPathefilePDF & "\" & sResp) = "" Then
+                    If Dir(spPathFilePDF & "\" & sResp) = "" Then
                         GoTo Errore_trasco
                     Else
                         If My.Computer.FileSystem.DirectoryExists(sPathFileTemp & "\" & "ORIG" & "\" & spCodice2) = False Then
                             MkDir(sPathFileTemp & "\" & "ORIG" & "\" & spCodice2)
                         End If
 
-                        FileCopy(Path.Combine(spPathefilePDF, spNomefilePDF),
+                        FileCopy(Path.Combine(spPathFilePDF, spNomefilePDF),
                                  Path.Combine(sPathFileTemp & "\" & "ORIG" & "\" & spCodice2, spNomefilePDF))
 
                         If My.Computer.FileSystem.FileExists(Path.Combine(sPathFileTemp & "\" & "ORIG" & "\" & spCodice2, spNomefilePDF)) Then
-                            Kill(Path.Combine(spPathefilePDF, spNomefilePDF))
+                            Kill(Path.Combine(spPathFilePDF, spNomefilePDF))
                         End If
 
                         fChiamaTrascodificaPDF = True
