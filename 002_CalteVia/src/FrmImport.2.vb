@@ -7,7 +7,7 @@ Partial Public Class FrmImport
 
     Private Sub FrmImport_Load(sender As Object, e As EventArgs) Handles MyBase.Load
 
-        ScriviLOG("Apertura FrmImport", "4")
+        ScriviLOG("Apertura FrmImport", LogMSG)
 
         ' The shared lists of files and form hashes start empty each time the form opens.
         ReDim vgblFileInCorso(-1)

@@ -239,7 +239,7 @@ Public Class frmExpDDT
             If dtAdo.Rows.Count > 0 Then
 
                 iAdo = 0
-                ScriviLOG("MSG iado: " & iAdo.ToString & " row.count: " & dtAdo.Rows.Count, "4")
+                ScriviLOG("MSG iado: " & iAdo.ToString & " row.count: " & dtAdo.Rows.Count, LogMSG)
 
                 sFileDDT = "DTV&" & DBT2T(dtAdo, iAdo, "ANNO") & "&" & _
                            dbN2T(dtAdo, iAdo, "NRO_REG", "0") & "&" & _
@@ -435,20 +435,20 @@ Public Class frmExpDDT
         ' Leggo i parametri di connessione FTP
         leggiParametriFtp_B2B()
 
-        Globale.ScriviLOG("MSG - apertuta connessione FTP ", "4")
+        Globale.ScriviLOG("MSG - apertuta connessione FTP ", Globale.LogMSG)
         ' The parameters were reloaded just above, which also repeats the connection test before
         ' uploading.
         Dim oFtp As New FTP.FTPclient(sServerFTP, sUteFTP, sPwdFTP)
 
         For i As Integer = 0 To UBound(vsFileCreati)
-            Globale.ScriviLOG("MSG - FPT creazione cartella " & sPathB2B & vsPathClienti(i), "4")
+            Globale.ScriviLOG("MSG - FPT creazione cartella " & sPathB2B & vsPathClienti(i), Globale.LogMSG)
             ' Each customer has its own folder named by VAT number or fiscal code. It is created
             ' before every upload.
             oFtp.FtpCreateDirectory(sPathB2B & vsPathClienti(i))
-            Globale.ScriviLOG("MSG - FPT upload file " & sPathScarico & vsFileCreati(i), "4")
+            Globale.ScriviLOG("MSG - FPT upload file " & sPathScarico & vsFileCreati(i), Globale.LogMSG)
             If oFtp.Upload(sPathScarico & vsFileCreati(i), sPathB2B & vsPathClienti(i) & "/" & vsFileCreati(i)) Then
 
-                Globale.ScriviLOG("MSG - FPT upload completato - Agg DDT per satato invio: " & vsAnnoDDT(i) & " " & vsNroRegDDT(i), "4")
+                Globale.ScriviLOG("MSG - FPT upload completato - Agg DDT per satato invio: " & vsAnnoDDT(i) & " " & vsNroRegDDT(i), Globale.LogMSG)
                 ' DATA_SPED is set only when Upload returns True. A note whose upload fails keeps
                 ' a null DATA_SPED and shows again under "DDT ancora da esportare".
                 sSQL = "UPDATE BOLLET SET DATA_SPED = " & D2DB(Format(Now(), "dd/MM/yyyy"))
@@ -461,7 +461,7 @@ Public Class frmExpDDT
             End If
             tsPb1.Value = tsPb1.Value + 1
         Next
-        Globale.ScriviLOG("MSG - Upload file terminato ", "4")
+        Globale.ScriviLOG("MSG - Upload file terminato ", Globale.LogMSG)
 
         tsLblFase.Text = ""
         tsPb1.Visible = False
@@ -656,7 +656,7 @@ Public Class frmExpDDT
 
         ' Leggo i parametri di connessione FTP
         leggiParametriFtp_B2B()
-        Globale.ScriviLOG("MSG - apertuta connessione FTP per controllo", "4")
+        Globale.ScriviLOG("MSG - apertuta connessione FTP per controllo", Globale.LogMSG)
         Dim oFtp As New FTP.FTPclient(sServerFTP, sUteFTP, sPwdFTP)
 
         Dim lst_item As ListViewItem
@@ -767,7 +767,7 @@ Public Class frmExpDDT
         Dim sDtActual As String
         Dim sDtMsg As String
 
-        ScriviLOG("MSG - apertuta connessione FTP per verifica iniziale", "4")
+        ScriviLOG("MSG - apertuta connessione FTP per verifica iniziale", LogMSG)
         sServerFTP = Globale.GetMyIni("CONNESSIONE", "FTPSERVER_B2B")
         If sServerFTP = "" Then
             Globale.WriMyIni("CONNESSIONE", "FTPSERVER_B2B", "")
@@ -832,7 +832,7 @@ Public Class frmExpDDT
             Dim oFtp As New FTP.FTPclient(sServerFTP, sUteFTP, sPwdFTP)
 
             Try
-                Globale.ScriviLOG("MSG - FPT creazione cartella per test " & sPathB2B & sPartIvaSoc, "4")
+                Globale.ScriviLOG("MSG - FPT creazione cartella per test " & sPathB2B & sPartIvaSoc, Globale.LogMSG)
                 oFtp.FtpCreateDirectory(sPathB2B & sPartIvaSoc)
 
                 ' Up to three existence checks. A leftover test file is deleted at the first hit,
@@ -847,10 +847,10 @@ Public Class frmExpDDT
                     End If
                 Loop
 
-                Globale.ScriviLOG("MSG - FPT Upload file per test " & sPathB2B & sPartIvaSoc, "4")
+                Globale.ScriviLOG("MSG - FPT Upload file per test " & sPathB2B & sPartIvaSoc, Globale.LogMSG)
                 If oFtp.Upload(sPathScarico & "TestFTP.TXT", sPathB2B & sPartIvaSoc & "/TestFTP.TXT") Then
 
-                    Globale.ScriviLOG("MSG - FPT Download file per test " & sPathB2B & sPartIvaSoc, "4")
+                    Globale.ScriviLOG("MSG - FPT Download file per test " & sPathB2B & sPartIvaSoc, Globale.LogMSG)
                     If Dir(sPathScarico & "TestFTP_Read.TXT") <> "" Then
                         Kill(sPathScarico & "TestFTP_Read.TXT")
                     End If
@@ -876,12 +876,12 @@ Public Class frmExpDDT
                 If oFtp.FtpFileExists(sPathB2B & sPartIvaSoc & "/TestFTP.TXT") Then
                     oFtp.FtpDelete(sPathB2B & sPartIvaSoc & "/TestFTP.TXT")
                 End If
-                Globale.ScriviLOG("MSG - FPT Test ok " & sPathB2B & sPartIvaSoc, "4")
+                Globale.ScriviLOG("MSG - FPT Test ok " & sPathB2B & sPartIvaSoc, Globale.LogMSG)
             Catch ex As Exception
                 imgFtp.Image = ImageList2.Images(3)
                 lblConnFtp.Text = "Connessione FTP non presente  (" & sServerFTP & ")"
-                ScriviLOG("MSG - FPT Test NON ok " & sPathB2B & sPartIvaSoc, "4")
-                ScriviLOG("MSG - FPT errore: " & ex.Message, "4")
+                ScriviLOG("MSG - FPT Test NON ok " & sPathB2B & sPartIvaSoc, LogMSG)
+                ScriviLOG("MSG - FPT errore: " & ex.Message, LogMSG)
             End Try
         End If
 

@@ -606,7 +606,7 @@ Partial Public Class frmImpDDT
             ' è andato tutto bene: commit della transazione
             DbTrCommit(2)
             ' From here the import is committed. File archiving errors below cannot undo it.
-            ScriviLOG("MSG - Import DDT terminato ", "4")
+            ScriviLOG("MSG - Import DDT terminato ", LogMSG)
 
 
             tsLblFase.Text = "DDT Acq. Creato correttamente con " & nRowsAgg.ToString & " ART inseriti: " & nArtInsert.ToString & " ART agg.: " & nArtUpdate.ToString
@@ -616,7 +616,7 @@ Partial Public Class frmImpDDT
             ' code. It is deleted only if the copy is found. With any other trace code, the file
             ' stays where it is.
             If sModalita = "LOCAL" Then
-                ScriviLOG("MSG - moadlità LOCAL: sposta i files elaborati: tracciato >> " & sCodTra, "4")
+                ScriviLOG("MSG - moadlità LOCAL: sposta i files elaborati: tracciato >> " & sCodTra, LogMSG)
                 Dim sNomeFileDest As String = ""
                 Dim sPath As String = ""
                 SeparaPathFile(sNomeFile, sPath, sNomeFileDest)
@@ -626,29 +626,29 @@ Partial Public Class frmImpDDT
 
                 If sCodTra = "BSDDT" Then
                     If Dir(sPath & "\ELAB\BIESSE", vbDirectory) = "" Then MkDir(sPath & "\ELAB\BIESSE")
-                    ScriviLOG("MSG - copia di " & sNomeFile & " in " & sPath & "\ELAB\BIESSE\" & sNomeFileDest, "4")
+                    ScriviLOG("MSG - copia di " & sNomeFile & " in " & sPath & "\ELAB\BIESSE\" & sNomeFileDest, LogMSG)
                     FileCopy(sNomeFile, sPath & "\ELAB\BIESSE\" & sNomeFileDest)
                     If Dir(sPath & "\ELAB\BIESSE\" & sNomeFileDest, vbNormal) <> "" Then
-                        ScriviLOG("MSG - cancellazione di " & sNomeFile, "4")
+                        ScriviLOG("MSG - cancellazione di " & sNomeFile, LogMSG)
                         Kill(sNomeFile)
                     End If
                 Else
 
                     If sCodTra = "IDGDDT" Then
                         If Dir(sPath & "\ELAB\IDG", vbDirectory) = "" Then MkDir(sPath & "\ELAB\IDG")
-                        ScriviLOG("MSG - copia di " & sNomeFile & " in " & sPath & "\ELAB\IDG\" & sNomeFileDest, "4")
+                        ScriviLOG("MSG - copia di " & sNomeFile & " in " & sPath & "\ELAB\IDG\" & sNomeFileDest, LogMSG)
                         FileCopy(sNomeFile, sPath & "\ELAB\IDG\" & sNomeFileDest)
                         If Dir(sPath & "\ELAB\IDG\" & sNomeFileDest, vbNormal) <> "" Then
-                            ScriviLOG("MSG - cancellazione di " & sNomeFile, "4")
+                            ScriviLOG("MSG - cancellazione di " & sNomeFile, LogMSG)
                             Kill(sNomeFile)
                         End If
                     Else
                         If sCodTra = "EG01DDT" Then
                             If Dir(sPath & "\ELAB\ELETTROGR01", vbDirectory) = "" Then MkDir(sPath & "\ELAB\ELETTROGR01")
-                            ScriviLOG("MSG - copia di " & sNomeFile & " in " & sPath & "\ELAB\ELETTROGR01\" & sNomeFileDest, "4")
+                            ScriviLOG("MSG - copia di " & sNomeFile & " in " & sPath & "\ELAB\ELETTROGR01\" & sNomeFileDest, LogMSG)
                             FileCopy(sNomeFile, sPath & "\ELAB\ELETTROGR01\" & sNomeFileDest)
                             If Dir(sPath & "\ELAB\ELETTROGR01\" & sNomeFileDest, vbNormal) <> "" Then
-                                ScriviLOG("MSG - cancellazione di " & sNomeFile, "4")
+                                ScriviLOG("MSG - cancellazione di " & sNomeFile, LogMSG)
                                 Kill(sNomeFile)
                             End If
 
@@ -656,10 +656,10 @@ Partial Public Class frmImpDDT
 
                             If sCodTra = "EMMEPIDDT" Then
                                 If Dir(sPath & "\ELAB\EMMEPI", vbDirectory) = "" Then MkDir(sPath & "\ELAB\EMMEPI")
-                                ScriviLOG("MSG - copia di " & sNomeFile & " in " & sPath & "\ELAB\EMMEPI\" & sNomeFileDest, "4")
+                                ScriviLOG("MSG - copia di " & sNomeFile & " in " & sPath & "\ELAB\EMMEPI\" & sNomeFileDest, LogMSG)
                                 FileCopy(sNomeFile, sPath & "\ELAB\EMMEPI\" & sNomeFileDest)
                                 If Dir(sPath & "\ELAB\EMMEPI\" & sNomeFileDest, vbNormal) <> "" Then
-                                    ScriviLOG("MSG - cancellazione di " & sNomeFile, "4")
+                                    ScriviLOG("MSG - cancellazione di " & sNomeFile, LogMSG)
                                     Kill(sNomeFile)
                                 End If
 
@@ -667,10 +667,10 @@ Partial Public Class frmImpDDT
 
                                 If sCodTra = "SACCHIDDT" Then
                                     If Dir(sPath & "\ELAB\SACCHI", vbDirectory) = "" Then MkDir(sPath & "\ELAB\SACCHI")
-                                    ScriviLOG("MSG - copia di " & sNomeFile & " in " & sPath & "\ELAB\SACCHI\" & sNomeFileDest, "4")
+                                    ScriviLOG("MSG - copia di " & sNomeFile & " in " & sPath & "\ELAB\SACCHI\" & sNomeFileDest, LogMSG)
                                     FileCopy(sNomeFile, sPath & "\ELAB\SACCHI\" & sNomeFileDest)
                                     If Dir(sPath & "\ELAB\SACCHI\" & sNomeFileDest, vbNormal) <> "" Then
-                                        ScriviLOG("MSG - cancellazione di " & sNomeFile, "4")
+                                        ScriviLOG("MSG - cancellazione di " & sNomeFile, LogMSG)
                                         Kill(sNomeFile)
                                     End If
                                 End If
@@ -690,7 +690,7 @@ Partial Public Class frmImpDDT
             ' the company's tax-number folder, and the local file is then archived in ELAB.
             If sModalita <> "LOCAL" Then
                 If Dir(sNomeFile, vbNormal) <> "" Then
-                    ScriviLOG("MSG - spostamento file elaborati su FTP ", "4")
+                    ScriviLOG("MSG - spostamento file elaborati su FTP ", LogMSG)
                     Dim oFile As System.IO.FileInfo = New System.IO.FileInfo(sNomeFile)
 
                     Dim sDescrSocieta As String = GetMyIni("MAIN", "SOCIETA")
@@ -710,7 +710,7 @@ Partial Public Class frmImpDDT
                     End If
                     dtAdo.Dispose()
 
-                    ScriviLOG("MSG - lettura parametri FTP ", "4")
+                    ScriviLOG("MSG - lettura parametri FTP ", LogMSG)
                     leggiParametriFtp()
                     Dim sPathElabFtp As String = sPathB2B & sPartIva & "/ELAB/"
 
@@ -721,14 +721,14 @@ Partial Public Class frmImpDDT
                     sFileNameRemoto = Replace(sFileNameRemoto, "#DTV", "DTV")
                     Dim sFullPathRemoto As String = oFile.FullName
                     sFullPathRemoto = Replace(sFullPathRemoto, "#DTV", "DTV")
-                    ScriviLOG("MSG - verifica l'esistenza del file su FTP " & sPathB2B & sPartIva & "/" & sFileNameRemoto, "4")
+                    ScriviLOG("MSG - verifica l'esistenza del file su FTP " & sPathB2B & sPartIva & "/" & sFileNameRemoto, LogMSG)
                     ' The rename moves the file on the server. If it is absent, only a note is
                     ' added to the status label and the local archiving still runs.
                     If fCli.FtpFileExists(sPathB2B & sPartIva & "/" & sFileNameRemoto) Then
                         fCli.FtpRename(sPathB2B & sPartIva & "/" & sFileNameRemoto, sPathElabFtp & sFileNameRemoto)
-                        ScriviLOG("MSG - caricamento file nella cartella elaborati " & sFullPathRemoto & " >>> " & sPathElabFtp & sFileNameRemoto, "4")
+                        ScriviLOG("MSG - caricamento file nella cartella elaborati " & sFullPathRemoto & " >>> " & sPathElabFtp & sFileNameRemoto, LogMSG)
                     Else
-                        ScriviLOG("MSG -il file non esiste su FTP ", "4")
+                        ScriviLOG("MSG -il file non esiste su FTP ", LogMSG)
                         tsLblFase.Text = tsLblFase.Text & " - file remoto non esite perchè elaborato in locale "
                     End If
 
@@ -740,11 +740,11 @@ Partial Public Class frmImpDDT
                     ' Unlike LOCAL mode, the copy goes straight into ELAB with no per-trace
                     ' subfolder.
                     If Dir(sPath & "\ELAB", vbDirectory) = "" Then MkDir(sPath & "\ELAB")
-                    ScriviLOG("MSG - copia di " & sNomeFile & " in " & sPath & "\ELAB\" & sNomeFileDest, "4")
+                    ScriviLOG("MSG - copia di " & sNomeFile & " in " & sPath & "\ELAB\" & sNomeFileDest, LogMSG)
                     FileCopy(sNomeFile, sPath & "\ELAB\" & sNomeFileDest)
 
                     If Dir(sPath & "\ELAB\" & sNomeFileDest, vbNormal) <> "" Then
-                        ScriviLOG("MSG - cancellazione di " & sNomeFile, "4")
+                        ScriviLOG("MSG - cancellazione di " & sNomeFile, LogMSG)
                         Kill(sNomeFile)
                     End If
 

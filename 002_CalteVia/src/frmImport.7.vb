@@ -142,23 +142,23 @@ Partial Public Class FrmImport
         Dim sAppoggio As String
         Dim bEsci As Boolean
 
-        ScriviLOG("Inizia verifica file: " & spNomeFile, "4")
+        ScriviLOG("Inizia verifica file: " & spNomeFile, LogMSG)
 
         ' A single fixed scratch file per Windows user; any earlier copy is deleted first.
         sAppoggio = Environ("USERPROFILE") & "\temp.xml"
 
 
         If Dir(sAppoggio) <> "" Then
-            ScriviLOG("cancella tmp: " & sAppoggio, "4")
+            ScriviLOG("cancella tmp: " & sAppoggio, LogMSG)
             Kill(sAppoggio)
         End If
 
-        ScriviLOG("Apre file in: " & spNomeFile, "4")
+        ScriviLOG("Apre file in: " & spNomeFile, LogMSG)
         ' The first pass copies the file unchanged; ReadLine/WriteLine rewrite line endings as
         ' CRLF, and the default StreamWriter writes UTF-8.
         reader = New StreamReader(spNomeFile)
 
-        ScriviLOG("Apre file out: " & sAppoggio, "4")
+        ScriviLOG("Apre file out: " & sAppoggio, LogMSG)
         writer = New StreamWriter(sAppoggio)
         writer.AutoFlush = True
 
@@ -174,7 +174,7 @@ Partial Public Class FrmImport
         writer.Close()
         writer.Dispose()
 
-        ScriviLOG("cancella file orig: " & spNomeFile, "4")
+        ScriviLOG("cancella file orig: " & spNomeFile, LogMSG)
         ' From here until the rewrite finishes, temp.xml is the only full copy of the content.
         Kill(spNomeFile)
 
@@ -223,7 +223,7 @@ Partial Public Class FrmImport
         fileRiscritto.Close()
         fileRiscritto.Dispose()
 
-        ScriviLOG("Fine verifica file", "4")
+        ScriviLOG("Fine verifica file", LogMSG)
     End Sub
 
     Private Sub c_Archivia_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles c_Archivia.Click
@@ -232,7 +232,7 @@ Partial Public Class FrmImport
         Dim sFileLista As List(Of String)
         Dim sListaFile() As String
 
-        ScriviLOG("MSG - archiviazione files iniziata", "4")
+        ScriviLOG("MSG - archiviazione files iniziata", LogMSG)
         ' The default button is No; any answer other than No goes ahead.
         If MsgBox("Confermi l'archiviazione tutti i files selezionati?", MsgBoxStyle.DefaultButton2 + MsgBoxStyle.Question + MsgBoxStyle.YesNo, Text) <> vbNo Then
 
@@ -258,7 +258,7 @@ Partial Public Class FrmImport
                         Kill(TxtPathLocale.Text & "\" & spNomeFile)
                     End If
 
-                    ScriviLOG("MSG - archiviato file " & TxtPathLocale.Text & "\" & spNomeFile & " in " & TxtPathLocale.Text & "\CANC\" & spNomeFile, "4")
+                    ScriviLOG("MSG - archiviato file " & TxtPathLocale.Text & "\" & spNomeFile & " in " & TxtPathLocale.Text & "\CANC\" & spNomeFile, LogMSG)
                 End If
             Next
 
@@ -288,7 +288,7 @@ Partial Public Class FrmImport
             Next
 
             CaricaElencoFile(sFileLista, "LOCAL")
-            ScriviLOG("MSG - archiviazione files terminata", "4")
+            ScriviLOG("MSG - archiviazione files terminata", LogMSG)
         End If
     End Sub
 
@@ -326,7 +326,7 @@ Partial Public Class FrmImport
         sPathFileTemp = TxtPathLocale.Text
         For Each sNome As String In oFtp.FtpListDirectory(sCartellaRemota)
             If sNome.StartsWith("DTV&", StringComparison.OrdinalIgnoreCase) And sNome.EndsWith(".xml", StringComparison.OrdinalIgnoreCase) Then
-                ScriviLOG("MSG - scarico da FTP " & sCartellaRemota & sNome, "4")
+                ScriviLOG("MSG - scarico da FTP " & sCartellaRemota & sNome, LogMSG)
                 If oFtp.Download(sCartellaRemota & sNome, sPathFileTemp & "\#" & sNome, True) Then vScaricati.Add(sPathFileTemp & "\#" & sNome)
             End If
         Next
@@ -407,14 +407,14 @@ Partial Public Class FrmImport
                     ' CODICE2 names the ORIG subfolder where the PDF is filed and PART_IVA is sent
                     ' as fileModel, so both are checked before the service is called.
                     If Trim(spCodiceBreve) = "" Then
-                        ScriviLOG("Il fornitore selezionato non ha il codice breve, necessario per la creazione delle cartelle dove copiare i file PDF originali dopo la trascodifica", "4")
+                        ScriviLOG("Il fornitore selezionato non ha il codice breve, necessario per la creazione delle cartelle dove copiare i file PDF originali dopo la trascodifica", LogMSG)
                         MsgBox("Il fornitore selezionato non ha il codice breve, necessario per la creazione delle cartelle dove copiare i file PDF originali dopo la trascodifica" & vbCr & vbCr & _
                                "Impostare il codice breve e ritentare l'operazione.", MsgBoxStyle.Exclamation, Me.Text)
                         Exit Sub
                     End If
 
                     If Trim(spIvaForn) = "" Then
-                        ScriviLOG("Il fornitore selezionato non ha la partita iva, necessaria per la trascodifica del file PDF.", "4")
+                        ScriviLOG("Il fornitore selezionato non ha la partita iva, necessaria per la trascodifica del file PDF.", LogMSG)
                         MsgBox("Il fornitore selezionato non ha la partita iva, necessaria per la trascodifica del file PDF." & vbCr & vbCr & _
                                "Impostare la partita iva e ritentare l'operazione.", MsgBoxStyle.Exclamation, Me.Text)
                         Exit Sub
@@ -430,7 +430,7 @@ Partial Public Class FrmImport
                                            Format(iForn, "00000")) Then
                         AnalizzapathLocale()
                     Else
-                        ScriviLOG("Errori durante la trascodifica del file PDF: PathFile\NomeFile", "4")
+                        ScriviLOG("Errori durante la trascodifica del file PDF: PathFile\NomeFile", LogMSG)
                         MsgBox("Errori durante la trascodifica del file PDF:  PathFile\NomeFile", MsgBoxStyle.Exclamation, Me.Text)
                     End If
                     MouseP(Me, 0)
@@ -497,7 +497,7 @@ Partial Public Class FrmImport
             sToken = CStr(dResp.SelectToken("data.token"))
         End If
 
-        ScriviLOG("Gestione del file: " & spFileOut, "4")
+        ScriviLOG("Gestione del file: " & spFileOut, LogMSG)
 
 
         If spFileOut <> "" Then
@@ -571,19 +571,19 @@ Partial Public Class FrmImport
 
                     ' An XML file with the same name is deleted before the new one is created.
                     If Dir(spPathFilePDF & "\" & sResp) <> "" Then
-                        ScriviLOG("Trovato giè il file XML: " & spPathFilePDF & "\" & sResp & " lo cancella.", "4")
+                        ScriviLOG("Trovato giè il file XML: " & spPathFilePDF & "\" & sResp & " lo cancella.", LogMSG)
                         Kill(spPathFilePDF & "\" & sResp)
                         Application.DoEvents()
                         System.Threading.Thread.Sleep(2000)
                     End If
 
-                    ScriviLOG("Creazione del file XML: " & spPathFilePDF & "\" & sResp, "4")
+                    ScriviLOG("Creazione del file XML: " & spPathFilePDF & "\" & sResp, LogMSG)
 
                     Dim fs As System.IO.FileStream = IO.File.Create(spPathFilePDF & "\" & sResp)
 
-                    ScriviLOG("Conversione da B64 a XML: ", "4")
+                    ScriviLOG("Conversione da B64 a XML: ", LogMSG)
                     Dim converted() As Byte = Convert.FromBase64String(string_base64)
-                    ScriviLOG("Scrittura file su disco", "4")
+                    ScriviLOG("Scrittura file su disco", LogMSG)
                     fs.Write(converted, 0, converted.Length)
 
                     fs.Close()
@@ -608,12 +608,12 @@ Partial Public Class FrmImport
                     End If
 
                 Else
-                    ScriviLOG("File non trascodificato perchè tipo documento non gestito: " & sSplitterNomeFile(0), "4")
+                    ScriviLOG("File non trascodificato perchè tipo documento non gestito: " & sSplitterNomeFile(0), LogMSG)
 
                 End If
             End If
         Else
-            ScriviLOG("Il file: " & spFileOut & " non è valido o non è stato trovato", "4")
+            ScriviLOG("Il file: " & spFileOut & " non è valido o non è stato trovato", LogMSG)
         End If
 
 ' Reached both by the GoTo and by falling through from every unsuccessful branch.
@@ -668,13 +668,13 @@ Errore_trasco:
                 responseFromServer = reader.ReadToEnd()
 
                 dObj = Newtonsoft.Json.Linq.JObject.Parse(responseFromServer)
-                ScriviLOG("Response API ricevuta da: " & spUrlApi, "4")
+                ScriviLOG("Response API ricevuta da: " & spUrlApi, LogMSG)
             End Using
 
             response.Close()
 
         Catch ex As Exception
-            ScriviLOG("Errore API: " & ex.Message, "4")
+            ScriviLOG("Errore API: " & ex.Message, LogMSG)
         End Try
 
         Return dObj

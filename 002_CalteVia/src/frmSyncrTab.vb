@@ -34,15 +34,15 @@ Public Class frmSyncrTab
         ScriviParametro("COPIADB", "PATH_DB_DEST", sPath, "")
         ScriviParametro("COPIADB", "NOME_DB_DEST", sDB, "")
 
-        ScriviLOG("INIZIO COPIA TABELLE ", "4")
+        ScriviLOG("INIZIO COPIA TABELLE ", LogMSG)
         
   
-        ScriviLOG("APERTURA DATABASE DESTINAZIONE:  " & txtDbTO.Text, "4")
+        ScriviLOG("APERTURA DATABASE DESTINAZIONE:  " & txtDbTO.Text, LogMSG)
         AdoDbTO = New System.Data.OleDb.OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0;Persist Security Info=False;Data Source=" & txtDbTO.Text)
         AdoDbTO.Open()
 
         If ckList.CheckedItems.Count = 0 Then
-            ScriviLOG("NESSUNA TABELLA DA COPIARE ", "4")
+            ScriviLOG("NESSUNA TABELLA DA COPIARE ", LogMSG)
         Else
             bCopiaTerminata = True
             For i = 0 To ckList.CheckedItems.Count - 1
@@ -59,13 +59,13 @@ Public Class frmSyncrTab
         ' with errors.
         If bCopiaTerminata Then
             If bElabAuto Then
-                ScriviLOG("COPIA TERMINATA CON SUCCESSO ", "4")
+                ScriviLOG("COPIA TERMINATA CON SUCCESSO ", LogMSG)
             Else
                 MsgBox("Copia termianta con successo", vbInformation)
             End If
         Else
             If bElabAuto Then
-                ScriviLOG("ATTENZIONE !!! - COPIA TERMINATA CON ERRORI ", "4")
+                ScriviLOG("ATTENZIONE !!! - COPIA TERMINATA CON ERRORI ", LogMSG)
             Else
                 MsgBox("Copia termianta con errori", vbExclamation)
             End If
@@ -83,7 +83,7 @@ Public Class frmSyncrTab
         ' Each statement runs in its own transaction and is committed at once, so the drop is
         ' already committed when the copy starts.
         TrDbTO = AdoDbTO.BeginTransaction(IsolationLevel.Chaos)
-        ScriviLOG("DBAGG  - " & sSQL, "4")
+        ScriviLOG("DBAGG  - " & sSQL, LogMSG)
         Try
             mycommand = New OleDb.OleDbCommand
             mycommand.CommandText = sSQL
@@ -94,14 +94,14 @@ Public Class frmSyncrTab
             TrDbTO.Dispose()
         Catch ex As Exception
             TrDbTO.Rollback()
-            ScriviLOG("DROP NON ESEGUITO: " & ex.Message, "4")
+            ScriviLOG("DROP NON ESEGUITO: " & ex.Message, LogMSG)
         End Try
         ' Single quotes in the source path are doubled because the path sits in a quoted IN
         ' literal, e.g. C:\l'archivio\A.MDB becomes 'C:\l''archivio\A.MDB'.
         sSQL = "SELECT * INTO " & psNomeTabella & " FROM  " & psNomeTabella & " IN '" & Replace(psDBPartenza, "'", "''") & "';"
 
         TrDbTO = AdoDbTO.BeginTransaction(IsolationLevel.Chaos)
-        ScriviLOG("DBAGG  - " & sSQL, "4")
+        ScriviLOG("DBAGG  - " & sSQL, LogMSG)
         Try
             mycommand = New OleDb.OleDbCommand
             mycommand.CommandText = sSQL
@@ -112,7 +112,7 @@ Public Class frmSyncrTab
             TrDbTO.Dispose()
         Catch ex As Exception
             TrDbTO.Rollback()
-            ScriviLOG("ERRORE COPIA " & psNomeTabella & ": " & ex.Message, "4")
+            ScriviLOG("ERRORE COPIA " & psNomeTabella & ": " & ex.Message, LogMSG)
             Return False
         End Try
 
