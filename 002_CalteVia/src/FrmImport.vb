@@ -8,10 +8,7 @@ Imports System.Security.Permissions
 Imports System.ComponentModel
 Imports System.Security.Principal
 Imports System.Collections.Generic
-Imports CalteVia.DataManager
-Imports CalteVia.AdminOptions
 Imports System.Diagnostics
-Imports parzPers
 Imports System.Xml.XPath
 Imports System.Net.Sockets
 Imports System.Net.Mail

@@ -7,9 +7,7 @@ Imports Microsoft.VisualBasic.FileIO
 Imports System.IO.Compression
 Imports Newtonsoft.Json
 Imports valvaNor.Globale
-Imports cn = CalteVia.ModConn
 Imports gl = valvaNor.Globale
-Imports md = CalteVia.Module1
 
 #End Region
 
